@@ -1,0 +1,6 @@
+Imports zvb
+''' <summary>
+''' Declares no members here.
+''' </summary>
+Public Class clsIntervention
+End Class

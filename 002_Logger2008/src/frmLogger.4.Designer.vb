@@ -1,0 +1,56 @@
+Partial Class frmLogger
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripListBox As System.Windows.Forms.ToolStrip
+    Friend WithEvents mnuAfterItems As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents mnuClearNow As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuNever As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu10000 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu1000 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu100 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCellContents As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuDebugList As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents NodePropertiesMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOperators As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmdInterventions As System.Windows.Forms.ToolStripButton
+    Friend WithEvents cmdSMS As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tmrSetpoint As System.Windows.Forms.Timer
+    Friend WithEvents mnuRefreshLogicWireSubscriptions As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveLogToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImageTimer As System.Windows.Forms.Timer
+    Friend WithEvents RecreateHelpMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SupervisorPasswordMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem15 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents LatestCodeLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents LatestBarcodeLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents FilterInstrumentsMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InterventionsMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddMaintenanceMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Sep1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RemoveMaintenanceMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Sep2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RegisterVisitMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SMSmenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SimulationMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StartSimulationMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem16 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SimButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SimLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents DimensionsMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CoordinatesMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MaintenanceDoneMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents IconsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuSynchronizeWithFSAFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSynchronizeWithFSAFileSpacer As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tmrSMSObject As System.Windows.Forms.Timer
+    Friend WithEvents cmdBarcodes As System.Windows.Forms.ToolStripButton
+    Friend WithEvents MaxBasketsMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuPausePolling As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuResumePolling As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tmrCells As System.Windows.Forms.Timer
+End Class
