@@ -676,7 +676,7 @@ Partial Class IPU
                 Select Case mStatus
                     Case dralaliaRobotOrLiftoutStatus.dralalia_1_Running
                         SendEscapeMessageForLogger(New Byte() {CByte(27), &H47, CByte(82), CByte(&HD)})
-                    Case dralaliaRobotOrLiftoutStatus.dralalia_3_Step
+                    Case dralaliaRobotOrLiftoutStatus.dralalia_3_Stepping
                         SendEscapeMessageForLogger(New Byte() {CByte(27), &H47, CByte(115), CByte(&HD)})
                         ' Setting Step lets exactly one instruction run, even past a stop line;
                         ' ExecuteInstruction clears the flag afterwards.

@@ -262,7 +262,7 @@ Friend Class Poller
                 Try
                     swLoop = Stopwatch.StartNew
 
-                    bb = getArrayNoWaitAddr(I2C_TIPI_PACCHETTI.SUBSCRIPTION_PACKET, Address)
+                    bb = getArrayNoWaitAddr(I2C_TIPI_PACCHETTI.NULLO, Address)
 
                     ' Address 0 means nothing was received. At least two bytes are needed because
                     ' the last byte is taken as bcc and two characters are trimmed when logging.

@@ -134,6 +134,16 @@ Module basData
         CheckOperatorsTable()
         TranslateAlarmsDescription()
     End Sub
+    ''' <summary>
+    ''' Creates a field of the given type and appends it to td.Fields; allowNull False makes it
+    ''' required. On a table already in the database the column is added at once.
+    ''' </summary>
+    Private Function AddField(ByVal Name As String, ByVal Type As DataTypeEnum, ByVal td As TableDef, ByVal allowNull As Boolean) As Field
+        Dim f As Field = td.CreateField(Name, Type)
+        f.Required = Not allowNull
+        td.Fields.Append(f)
+        Return f
+    End Function
     Private Sub CheckFields()
         Dim tb As TableDef = gDB.TableDefs("Instruments")
         Dim f As Field = Nothing

@@ -109,6 +109,15 @@ Module basEnums
     dralalia_08_Failure                     '' double exceeding in few seconds
     dralalia_10_MessageTriggered = 10       '' not for variables. Message properly refreshed
     dralalia_11_MessageResetted
+    '' the line's own alarm levels, which sound on trigger and reset (Alarm.AlarmStatus)
+    OnWarning = dralalia_01_Insufficient
+    OnAlert = dralalia_04_Exceeding
+    OnAlarm = dralalia_08_Failure
+  End Enum
+
+  ''' <remarks>Program numbers with a fixed role; 65 is the program memory every unit starts from</remarks>
+  Public Enum dralaliaProgramNumbers As Integer
+    dralalia_P_ProgMem = 65
   End Enum
 
   Public InterventionTypes() As String

@@ -216,7 +216,7 @@ Module basGlobal
 
 #Region "Page Header"
   Public Function GetVersionString(Optional ByVal Revision As Boolean = False, Optional ByVal MonthYear As Boolean = False, Optional ByVal Title As Boolean = True) As String
-    Dim v As Version = My.Application.Info.Version
+    Dim v As System.Version = My.Application.Info.Version
     GetVersionString = ""
     If Title Then GetVersionString = "Dralalia Logger 2008 "
     GetVersionString &= gTR("Version") & " " & v.Major & "." & v.Minor
@@ -225,7 +225,7 @@ Module basGlobal
   End Function
 
   Public Function GetVersionString0() As String
-    Dim ThisVersion As Version
+    Dim ThisVersion As System.Version
     Dim vdate As Date
     GetVersionString0 = ""
     vdate = System.IO.File.GetCreationTime(My.Application.Info.DirectoryPath)
@@ -576,6 +576,14 @@ Module basGlobal
   End Function
 
 #Region "Supervisor Password"
+  ''' <summary>
+  ''' Reads the supervisor password, kept hex-coded in the registry (Information\Supervisor), into
+  ''' basData.pwd. None set gives "". frmNewPassword changes it.
+  ''' </summary>
+  Public Sub CheckPassword()
+    pwd = Encrypt(GetSetting(My.Application.Info.Title, "Information", "Supervisor", ""), True)
+  End Sub
+
   Private Function SupervisorPassword(Optional ByVal Force As Boolean = False) As Boolean
     ' Cancelling the dialog leaves the result False.
     If frmPassword.ShowDialog = System.Windows.Forms.DialogResult.OK Then

@@ -5,8 +5,6 @@ Imports System.Xml
 Imports System.Xml.Serialization
 Imports System.Xml.Linq
 Imports Logger2008.PublicDictionariesListsObjects
-Imports Logger2008.frmLogger
-Imports Logger2008.frmGraphics
 Imports Logger2008.basSerial_BCR_41245
 
 Module basLogger

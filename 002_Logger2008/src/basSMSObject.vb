@@ -168,19 +168,19 @@ Module basSMSobject
         Dim txt As String = gTR("Alarm") & " "
         ' Unlisted statuses give just "Alarm ".
         Select Case at
-            Case dralaliaAlarmStatus.dralalia_01_TooLow
+            Case dralaliaAlarmStatus.dralalia_01_Insufficient
                 txt &= gTR("Too low")
-            Case dralaliaAlarmStatus.dralalia_02_TooLowPrewarn
+            Case dralaliaAlarmStatus.dralalia_02_PrewarnLow
                 txt &= gTR("Too low prewarn")
-            Case dralaliaAlarmStatus.dralalia_03_TooHighPrewarn
+            Case dralaliaAlarmStatus.dralalia_03_PrewarnHigh
                 txt &= gTR("Too high prewarn")
-            Case dralaliaAlarmStatus.dralalia_04_TooHigh
+            Case dralaliaAlarmStatus.dralalia_04_Exceeding
                 txt &= gTR("Too high")
-            Case dralaliaAlarmStatus.dralalia_06_Prewarn
+            Case dralaliaAlarmStatus.dralalia_06_MaintenancePrewarn
                 txt &= gTR("Prewarn")
-            Case dralaliaAlarmStatus.dralalia_07_DueAlarm
+            Case dralaliaAlarmStatus.dralalia_07_MaintenanceDue
                 txt &= gTR("Due")
-            Case dralaliaAlarmStatus.dralalia_08_FailureAlarm
+            Case dralaliaAlarmStatus.dralalia_08_Failure
                 txt &= gTR("Failure")
         End Select
         Return txt

@@ -453,6 +453,9 @@ Friend Module basSimulator
         s = fso.GetParentFolderName(s) & "\" & fso.GetBaseName(s) & " simulation.mdb"
         Return s
     End Function
+    Private Function BlocksOfLb(ByVal bd As String) As IEnumerable(Of XElement)
+        Return From b In docFsp.Root.Elements("block") Where b.Element("lb").Value = bd Select b
+    End Function
     ''' <summary>
     ''' This lists logic wires "LW/n" by the _lb module they connect to and writes the result only
     ''' to Debug. Val of the text after "LW/" gives n, so "LW/12" gives 12.
@@ -536,7 +539,7 @@ Friend Module basSimulator
             Dim bd As String
             Dim nlb As New List(Of XElement)
             bd = m.ToString
-            Dim el = From b In docFsp.Root.Elements("block") Where b.Element("lb").Value = bd Select b
+            Dim el = BlocksOfLb(bd)
             If Not el Is Nothing Then
                 bd = el.<description_a>.Value.ToString
             End If

@@ -34,6 +34,20 @@ Module basTranslator
         Return myList
     End Function
 
+    ''' <summary>
+    ''' Needs Initialize to have opened mDB. Gives Translations a column for each language of the
+    ''' Languages table that has none yet, so gTR can read and fill it.
+    ''' </summary>
+    Public Sub AddTranslations()
+        Dim td As TableDef = mDB.TableDefs("Translations")
+        For Each Language As String In GetLanguages()
+            Dim f As Field = Nothing
+            ' Fields() throws when the field is missing.
+            Try : f = td.Fields(Language) : Catch ex As Exception : End Try
+            If f Is Nothing Then td.Fields.Append(td.CreateField(Language, DataTypeEnum.dbText))
+        Next
+    End Sub
+
 
         ' ''' <summary>
         ' ''' Translate string Phrase from Original language to current language

@@ -504,9 +504,9 @@ Module basXML
                 Select Case ni.Maintenance.AlarmStatus
                     Case dralaliaAlarmStatus.dralalia_00_NoAlarm
                         cap = "MaintenanceGreen"
-                    Case dralaliaAlarmStatus.dralalia_06_MaintenanceAlarmLevel1
+                    Case dralaliaAlarmStatus.dralalia_06_MaintenancePrewarn
                         cap = "MaintenanceYellow"
-                    Case dralaliaAlarmStatus.dralalia_07_MaintenanceAlarmLevel2
+                    Case dralaliaAlarmStatus.dralalia_07_MaintenanceDue
                         cap = "MaintenanceRed"
                 End Select
 
@@ -520,13 +520,13 @@ Module basXML
                 Select Case ni.Status
                     Case dralaliaRobotOrLiftoutStatus.dralalia_0_Idle
                         cap = "RobotIdle"
-                    Case dralaliaRobotOrLiftoutStatus.dralalia_1_Run                'has a job or a position
+                    Case dralaliaRobotOrLiftoutStatus.dralalia_1_Running                'has a job or a position
                         cap = "RobotRun"
-                    Case dralaliaRobotOrLiftoutStatus.dralalia_2_Service_Mode
+                    Case dralaliaRobotOrLiftoutStatus.dralalia_2_Service
                         cap = "RobotService"
-                    Case dralaliaRobotOrLiftoutStatus.dralalia_3_Step_Mode
+                    Case dralaliaRobotOrLiftoutStatus.dralalia_3_Stepping
                         cap = "RobotStep"
-                    Case dralaliaRobotOrLiftoutStatus.dralalia_4_Stop                 'robot is in the intermediate stop code "AE"
+                    Case dralaliaRobotOrLiftoutStatus.dralalia_4_Stopped                 'robot is in the intermediate stop code "AE"
                         cap = "RobotStop"
                 End Select
 
@@ -559,12 +559,12 @@ Module basXML
                     End If
                 Else
                     Select Case ni.AlarmStatus
-                        Case dralaliaAlarmStatus.dralalia_10_AlarmActive, 11
+                        Case dralaliaAlarmStatus.dralalia_10_MessageTriggered, 11
                             cap = "AlarmGreen"
                         Case dralaliaAlarmStatus.dralalia_00_NoAlarm
                             cap = "AlarmGreen"
-                        Case dralaliaAlarmStatus.dralalia_04_AlarmEvent, _
-                                dralaliaAlarmStatus.dralalia_01_AlarmDetected            '->Red
+                        Case dralaliaAlarmStatus.dralalia_04_Exceeding, _
+                                dralaliaAlarmStatus.dralalia_01_Insufficient            '->Red
                             cap = "AlarmRed"
                     End Select
                 End If

@@ -10,6 +10,15 @@ Public Class clsNodeInfo
   Friend XmlElement As XmlElement
   Friend Maintenance As clsMaintenance = Nothing
   ''' <summary>
+  ''' The prewarn limits of this node's maintenance; Nothing when it has no maintenance.
+  ''' </summary>
+  Friend ReadOnly Property Prewarn As Double()
+    Get
+      If Maintenance Is Nothing Then Return Nothing
+      Return Maintenance.Prewarn
+    End Get
+  End Property
+  ''' <summary>
   ''' -1 means no control character has been stored yet.
   ''' </summary>
   Private mCurrentCC As Integer = -1

@@ -105,8 +105,8 @@ Public Class frmInterventions
     With lstType.Columns
       .Clear()
       ' With a client width of 200, the columns get 50 and 140 pixels.
-      .Add(gTR("Type"), lstType.ClientSize.Width * 0.25)
-      .Add(gTR("Intervention"), lstType.ClientSize.Width * 0.7)
+      .Add(gTR("Type"), CInt(lstType.ClientSize.Width * 0.25))
+      .Add(gTR("Intervention"), CInt(lstType.ClientSize.Width * 0.7))
     End With
     With lstType.Items
       .Clear()

@@ -212,7 +212,7 @@ Partial Public Class frmLogger
                     Dim r As Boolean = StartStopSession(True, False)
                     If r Then
 
-                        Initialize()
+                        basLogger.Initialize()
 
                         Dim FoundFileName As String = gAppPath & "\bypass.txt"
                         ' bypass.txt marks transmission as ongoing and returns at once. This skips

@@ -9,22 +9,6 @@ Partial Public Class frmLogger
     ''' the list is cleared.
     ''' </summary>
     Dim AutomaticClearAfter As Integer
-    Private Current As Byte
-    Private InhibitCascade As Boolean
-
-    Friend WithEvents mnuCheckUsb As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents lstBox As System.Windows.Forms.ListView
-    Friend WithEvents mnuStartNewDB As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnuEnableLicence As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents lblOperator As System.Windows.Forms.ToolStripStatusLabel
-    Friend WithEvents lstLog As System.Windows.Forms.ListView
-    Friend WithEvents mnuNever As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnu10000 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnu1000 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnu100 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents CoordinatesMenu As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents tvwBox As System.Windows.Forms.TreeView
-    Friend WithEvents txttest As System.Windows.Forms.TextBox
 
     Private Sub lstLog_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstLog.SelectedIndexChanged
         If InhibitCascade Then Exit Sub
@@ -361,7 +345,6 @@ legalKey:
         End If
     End Sub
 
-    Private WithEvents MyTimer As System.Timers.Timer
     ''' <summary>
     ''' This only writes each alarm or instrument and its affected positions to the debug output. It
     ''' changes nothing.

@@ -70,8 +70,6 @@ Partial Public Class frmLogger
 
     ' This will hold the alarm information
 
-    ' Automatic clear after "x" minutes
-    Dim AutomaticClearAfter As Int32
 
     ''' <summary>
     ''' String fields start as Nothing. The &amp; operator and = comparison treat Nothing as an
@@ -86,6 +84,11 @@ Partial Public Class frmLogger
     Dim sw As Stopwatch
 
     Dim InhibitCascade As Boolean
+    ''' <summary>
+    ''' Set while tvwBox_AfterCheck clears the wires under Logic_Wires, so the checks it causes
+    ''' return at once.
+    ''' </summary>
+    Dim al As Boolean
 
     Dim Loaded As Boolean
 

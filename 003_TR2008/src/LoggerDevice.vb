@@ -28,7 +28,7 @@ Public Class LoggerDevice
         Return mc.sendFile(I2Caddress, data, True, True)
     End Function
 
-    Public Function getString(ByRef lastPacketType As DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI) As String
+    Public Function getString(Optional ByRef lastPacketType As DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI = DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI.NULLO) As String
         Return enc.GetString(mc.getFile(lastPacketType))
     End Function
 
@@ -36,7 +36,7 @@ Public Class LoggerDevice
         Return mc.getFile(lastPacketType)
     End Function
 
-    Public Function getFile(ByRef lastPacketType As DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI) As String
+    Public Function getFile(Optional ByRef lastPacketType As DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI = DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI.NULLO) As String
         Dim response As String = ""
         ' If the read fails, response stays empty and that empty string is returned.
         On Error Resume Next
@@ -74,7 +74,7 @@ Public Class LoggerDevice
         Return (LoggerVersion)
     End Function
 
-    Public Function getFileNoWait(ByRef lastPacketType As DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI) As String
+    Public Function getFileNoWait(Optional ByRef lastPacketType As DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI = DaltaNor.I2C_dralalia.I2C_TIPI_PACCHETTI.NULLO) As String
         Dim result As String = ""
         Try
             Dim responso As String = enc.GetString(mc.getFileNoWait(lastPacketType))

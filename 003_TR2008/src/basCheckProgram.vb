@@ -7,7 +7,7 @@ Module basCheckProgram
     Sub ListProgramCheck()
         sb = New StringBuilder
         Cursor.Current = Cursors.WaitCursor
-        sb.AppendLine(get_Starter("Check The Program"))
+        sb.AppendLine(Starter("Check The Program"))
         sb.AppendLine("<h1>" & gTR("Check The Program") & "</h1>")
         sb.AppendLine(CurrentPath)
 

@@ -211,7 +211,7 @@ As Long
     Public Function GetVersionString(Optional ByVal Revision As Boolean = False, Optional ByVal MonthYear As Boolean = False, Optional ByVal Title As Boolean = True) As String
 
         Dim s As String = ""
-        Dim ver As Version = My.Application.Info.Version
+        Dim ver As System.Version = My.Application.Info.Version
         If Title Then
             s = "TR2008 "
         End If

@@ -14,9 +14,11 @@ Module basNodeAdderRemover
             tvn = frmMain.tvwImp.Nodes
         End If
         If Not n.Parent Is Nothing Then tvn = n.Parent.Nodes
+        ' The index is read before Remove: Mono resets it to 0 on a detached node.
+        Dim Index As Integer = n.Index
         n.Remove()
         n.Text = Name
-        tvn.Insert(n.Index, n)
+        tvn.Insert(Index, n)
         If Reposition Then
             If n.IsVisible Then n.TreeView.SelectedNode = n
         End If

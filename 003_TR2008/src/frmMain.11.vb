@@ -13,7 +13,7 @@ Partial Public Class frmMain
         If n Is Nothing Then Exit Sub
         Dim myProperty As String = CType(sender, ToolStripMenuItem).Tag.ToString
         Dim NewValue As String = sender.ToString
-        Dim xe As XmlElement = CType(n.Tag, clsNodeInfo).XMLelement()
+        Dim xe As XmlElement = CType(n.Tag, clsNodeInfo).XMLelement
 
         Try
             xe.SetAttribute(myProperty, NewValue)

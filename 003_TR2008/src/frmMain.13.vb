@@ -816,6 +816,11 @@ exitHere:
         EnableControls()
     End Sub
     '
+    Private Sub ClearNavigationTail()
+        ' A new selection drops the entries ahead of the current one, as Explorer does.
+        If CurrentNavigateIndex < NavigationList.Count - 1 Then NavigationList.RemoveRange(CurrentNavigateIndex + 1, NavigationList.Count - CurrentNavigateIndex - 1)
+    End Sub
+    '
     Private Sub UpdateNavigation()
         '
         If Not tvwBox.Visible Then Exit Sub

@@ -286,7 +286,7 @@ Partial Public Class frmMain
         Dim Language As String
         Dim Languages As Collection
         Dim mnuItem As ToolStripMenuItem = Nothing
-        Languages = GetLanguages()
+        Languages = New Collection : For Each l As String In GetLanguages() : Languages.Add(l) : Next
         Language = ""
         ' Collection is 1-based.
         For i As Integer = 1 To Languages.Count

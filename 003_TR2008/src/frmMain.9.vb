@@ -268,7 +268,7 @@ NodeFound:
         End Try
     End Sub
 
-    Private Sub RefreshCaptions(ByVal n As TreeNode, ByVal Imp As Boolean)
+    Private Sub RefreshCaptions(ByVal n As TreeNode, Optional ByVal Imp As Boolean = False)
         If n Is Nothing Then Exit Sub
         ' BeginUpdate calls nest, and the tree redraws only after the outermost EndUpdate, so the
         ' recursion repaints once.

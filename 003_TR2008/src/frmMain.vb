@@ -75,7 +75,6 @@ Partial Public Class frmMain
     Private sw As Stopwatch
     Private sb As New StringBuilder()
     Private et As Double
-    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByRef lParam As Object) As Integer
     ''' <summary>
     ''' XmlElement does not override Equals or GetHashCode, so a lookup only succeeds with the very
     ''' same element instance that was used as the key, not with an element of equal content.
