@@ -196,7 +196,8 @@ Module basXML
         Dim path As String = ""
         If Not gDoc Is Nothing Then
             path = gDoc.BaseURI
-            If Left(LCase(path), 8) = "file:///" Then path = Mid(path, 9)
+            ' "file:///C:/x" keeps "C:/x"; "file:///x", a path with no drive letter, keeps its root "/x".
+            If Left(LCase(path), 8) = "file:///" Then path = Mid(path, If(Mid(path, 10, 1) = ":", 9, 8))
             If Left(LCase(path), 8) = "file:///" Then path = Mid(path, 9)
             If LCase(path).StartsWith("file:") Then path = Mid(path, 6)
             path = Replace(path, "/", "\")

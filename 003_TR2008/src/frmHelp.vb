@@ -27,7 +27,7 @@ Public Class frmHelp
         Translator()
     End Sub
 
-    Private Sub frmHelp_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmHelp_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
         Dim n As TreeNode = frmMain.tvwBox.SelectedNode
         If n Is Nothing OrElse PU Is Nothing Then Exit Sub
         Dim xe As Xml.XmlElement = CType(n.Tag, clsNodeInfo).XMLelement
