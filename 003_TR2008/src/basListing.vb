@@ -85,8 +85,8 @@ Module basListing
                                 If TypeOf scmd Is Xml.XmlElement Then
                                     Dim xi As Xml.XmlElement = scmd
                                     Nd = NodePerXML(xi)
-                                    ' The node text is cut to 34 characters and then trimmed.
-                                    s = Left(Nd.Text, 34).Trim
+                                    ' The comment that ends the node text is cut off, then the rest is trimmed.
+                                    s = Left(Nd.Text, Len(Nd.Text) - Len(xi.GetAttribute("C"))).Trim
                                     If Nd Is Nd.Parent.FirstNode Then
                                         s = "<strong>" & s & "</strong>"
                                     End If
