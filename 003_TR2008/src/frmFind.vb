@@ -394,6 +394,7 @@ Public Class frmFind
             Display = Strings.Left(Display, N - 1)
         End If
         tMask = Display_Mask(Display)
+        If tMask.Length > 0 Then tMask &= comm
         Return tMask
 
     End Function

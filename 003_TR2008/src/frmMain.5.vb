@@ -264,7 +264,7 @@ Partial Public Class frmMain
         ' Collapsing and expanding the root first leaves only the paths to noted nodes open once
         ' EnsureVisible runs.
         With tvwBox.Nodes(0)
-            .Collapse()
+            .Collapse(False)
             .Expand()
         End With
         Cursor.Current = Cursors.Default

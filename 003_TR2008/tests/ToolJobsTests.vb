@@ -26,15 +26,19 @@ Public Class ToolJobsTests
     End Function
 
     ''' <summary>
-    ''' Closes every message box as it opens (Mono's Process.Start can't open a .txt, and the
-    ''' handlers tell so in a message box), counting them.
+    ''' Answers every modal dialog as it opens (a message box, frmAbout): with its Yes or OK button
+    ''' where it has one, else by closing it; counts them. Mono's Process.Start can't open a .txt,
+    ''' and the listing handlers tell so in a message box.
     ''' </summary>
     Private MessageBoxes As Integer
-    Private Function CloseMessageBoxes() As Timer
+    Private Function AnswerDialogs() As Timer
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList
-                                   If fm.GetType.Name = "MessageBoxForm" Then MessageBoxes += 1 : fm.Close()
+                                   If Not fm.Modal Then Continue For
+                                   MessageBoxes += 1
+                                   Dim b As Button = fm.Controls.OfType(Of Button).FirstOrDefault(Function(c) c.Text = "Yes" OrElse c.Text = "OK")
+                                   If b Is Nothing Then fm.Close() Else b.PerformClick()
                                Next
                            End Sub
         t.Start()
@@ -99,7 +103,7 @@ Public Class ToolJobsTests
                                   "<I A=""'30"" C=""..."" />", "<I A=""'30"" C=""..."" Commented=""1"" />")
         Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
         SaveSetting("TR2008", "Options", "Language", "English")
-        Dim t As Timer = CloseMessageBoxes()
+        Dim t As Timer = AnswerDialogs()
         Try
             f.Show()
             Assert.True(f.OpenFile(Main))
@@ -152,10 +156,205 @@ Public Class ToolJobsTests
             f.mnuShowCommented.PerformClick()
             Assert.Equal(Color.Magenta, Instruction(f.tvwBox, 1, 8).BackColor)
             ' The two .txt listings each told in a message box that Mono could not open the file; the
-            ' lift-out speeds asked whether to open theirs.
+            ' lift-out speeds asked whether to open theirs (Yes: Mono's failure is ignored).
             Assert.Equal(3, MessageBoxes)
         Finally
             t.Dispose()
+            f.Closefile(False)
+            f.Close()
+            Directory.Delete(Folder, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Job 8: frmFind finds the Move X instructions by mask, replaces one with a new comment,
+    ''' deletes another, goes to a third; then Collapse Tree.
+    ''' </summary>
+    <Fact>
+    Public Sub FindReplaceDeleteGoToAndCollapse()
+        Dim Main As String = Cmex("Line.cmex")
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        SaveSetting("TR2008", "Options", "Language", "English")
+        Dim t As Timer = AnswerDialogs()
+        Dim Find As TR2008.frmFind = Nothing
+        Try
+            f.Show()
+            Assert.True(f.OpenFile(Main))
+            f.mnuFindReplace.PerformClick()
+            Find = TR2008.My.MyProject.Forms.frmFind
+            Find.txtBox.Text = "Move X ##"
+            Find.cmdSearch.PerformClick()
+            Assert.Equal(6, Find.lstResult.Items.Count)
+
+            Find.lstResult.Items(0).Checked = True
+            Find.txtReplace.Text = "Move X 03;Over tank 5"
+            Find.chkReplace.Checked = True
+            Find.cmdReplace.PerformClick()
+            Dim Wash As Xml.XmlElement = CType(TR2008.basXML.gDoc.SelectSingleNode("//Robot[@N='A']/Programs/R"), Xml.XmlElement)
+            Assert.Equal("X03", Wash.ChildNodes(4).Attributes("A").Value)
+            Assert.Equal("Over tank 5", Wash.ChildNodes(4).Attributes("C").Value)
+
+            Find.lstResult.Items(1).Checked = True
+            Run(Find, "EnableControls")
+            Find.cmdDelete.PerformClick()
+            Assert.Equal(10, Wash.SelectNodes("I").Count)
+            Assert.False(Wash.OuterXml.Contains("A=""X02"""))
+
+            Dim Rinse As ListViewItem = Find.lstResult.Items.Cast(Of ListViewItem).Single(Function(i) i.SubItems(1).Text = "Prg N°01 Rinse")
+            Rinse.Selected = True
+            Find.cmdGoto.PerformClick()
+            Assert.Same(Rinse.Tag, f.tvwBox.SelectedNode)
+
+            f.mnuCollapseTree.PerformClick()
+            Assert.True(f.tvwBox.Nodes(0).IsExpanded)
+            Assert.Equal("", String.Join(",", f.tvwBox.Nodes(0).Nodes.Cast(Of TreeNode).Where(Function(n) n.IsExpanded).Select(Function(n) n.Text)))
+        Finally
+            t.Dispose()
+            If Find IsNot Nothing Then Find.Close()
+            f.Closefile(False)
+            f.Close()
+            Directory.Delete(Folder, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Job 9: PU version changed from the Versions menu; comments replaced with frmComments, then
+    ''' rebuilt by Update Everything (the old ones kept in a backup file), then all removed.
+    ''' </summary>
+    <Fact>
+    Public Sub VersionsAndComments()
+        Dim Main As String = Cmex("Line.cmex")
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        SaveSetting("TR2008", "Options", "Language", "English")
+        Dim t As Timer = AnswerDialogs()
+        Try
+            f.Show()
+            Assert.True(f.OpenFile(Main))
+            f.mnuVersions.DropDownItems.Cast(Of ToolStripMenuItem).Single(Function(m) m.Text = "01.01").PerformClick()
+            Assert.Equal("01.01", TR2008.basXML.gDoc.SelectSingleNode("Machine/Project/@PUversion").Value)
+            Assert.StartsWith("Project PUversion=01.01", f.tvwBox.Nodes(0).Nodes(0).Text.Trim)
+            f.mnuVersions.DropDownItems.Cast(Of ToolStripMenuItem).Single(Function(m) m.Text = "01.02").PerformClick()
+
+            Dim Comments As TR2008.frmComments = TR2008.My.MyProject.Forms.frmComments
+            Comments.FindTextBox.Text = "Tank"
+            Comments.ReplaceTextBox.Text = "Bath"
+            Run(Comments, "GoButton_Click", Comments.GoButton, EventArgs.Empty)
+            Assert.Equal(0, TR2008.basXML.gDoc.SelectNodes("//I[contains(@C,'Tank')]").Count)
+            Assert.Equal("Bath 3", TR2008.basXML.gDoc.SelectSingleNode("//Robot[@N='A']/Programs/R/I[@A='X02']/@C").Value)
+
+            f.mnuUpdateAllComments.PerformClick()
+            Dim Backup As String = Path.Combine(Folder, "Line (with original comments).cmex")
+            Assert.Contains("C=""Bath 3""", File.ReadAllText(Backup))
+            Assert.Equal("Tank 3", TR2008.basXML.gDoc.SelectSingleNode("//Robot[@N='A']/Programs/R/I[@A='X02']/@C").Value)
+            Assert.Contains("C=""Tank 3""", File.ReadAllText(Main))
+
+            f.mnuRemoveAllComments.PerformClick()
+            Dim Saved As New Xml.XmlDocument
+            Saved.Load(Main)
+            Assert.True(Saved.SelectNodes("//I").Cast(Of Xml.XmlElement).All(Function(i) i.GetAttribute("C") = ""))
+        Finally
+            t.Dispose()
+            f.Closefile(False)
+            f.Close()
+            Directory.Delete(Folder, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Job 10: options (line numbers, confirmations, comment modification), view toggles, the
+    ''' language and the Back / Forward / Clear history navigation. Every setting is set back.
+    ''' </summary>
+    <Fact>
+    Public Sub OptionsViewLanguagesAndNavigation()
+        Dim Main As String = Cmex("Line.cmex")
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        SaveSetting("TR2008", "Options", "Language", "English")
+        Try
+            f.Show()
+            Assert.True(f.OpenFile(Main))
+            Dim Wash As TreeNode = Instruction(f.tvwBox, 1, 0).Parent
+            f.mnuShowLineNumbers.PerformClick()
+            Assert.Matches("^00 - Program 01 +Wash$", Wash.Nodes(0).Text)
+            Assert.Matches("^10 - End of Program", Wash.Nodes(10).Text)
+            f.mnuShowLineNumbers.PerformClick()
+            Assert.Matches("^ Program 01 +Wash$", Wash.Nodes(0).Text)
+
+            Dim Ask As Boolean = f.mnuAskForConfirmation.Checked
+            f.mnuAskForConfirmation.PerformClick()
+            Assert.Equal(CInt(Not Ask).ToString, GetSetting("TR2008", "OptionMenus", "mnuAskForConfirmation"))
+            f.mnuAskForConfirmation.PerformClick()
+            Assert.Equal(Ask, f.mnuAskForConfirmation.Checked)
+
+            f.mnuAutomaticComment.PerformClick()
+            Assert.False(f.mnuAskForConfirmationComment.Checked Or f.mnuNoModificationComment.Checked)
+            Assert.EndsWith("= " & f.mnuAutomaticComment.Text, f.mnuCommentModification.Text)
+            f.mnuAskForConfirmationComment.PerformClick()
+            Assert.False(f.mnuAutomaticComment.Checked)
+
+            f.mnuShowToolBar.PerformClick()
+            Assert.False(f.ToolBar.Visible)
+            f.mnuShowToolBar.PerformClick()
+            Assert.True(f.ToolBar.Visible)
+            f.mnuTextInToolBar.PerformClick()
+            Assert.True(f.ToolBar.Items.OfType(Of ToolStripLabel).All(Function(l) Not l.Visible))
+            f.mnuTextInToolBar.PerformClick()
+            Assert.Equal("-1", GetSetting("TR2008", "Options", "Show Text"))
+
+            f.mnuLanguages.DropDownItems.Cast(Of ToolStripItem).Single(Function(m) m.Text = "Italiano").PerformClick()
+            Assert.Equal("Opzioni", f.mnuOptions.Text)
+            Assert.Equal("Italiano", GetSetting("TR2008", "Options", "Language"))
+            f.mnuLanguages.DropDownItems.Cast(Of ToolStripItem).Single(Function(m) m.Text = "English").PerformClick()
+            Assert.Equal("Options", f.mnuOptions.Text)
+
+            For Each n As TreeNode In {Wash.Nodes(1), Wash.Nodes(2), Wash.Nodes(3)}
+                f.tvwBox.SelectedNode = n
+            Next
+            f.BackMenu.PerformClick()
+            Assert.Same(Wash.Nodes(2), f.tvwBox.SelectedNode)
+            f.ForwardMenu.PerformClick()
+            Assert.Same(Wash.Nodes(3), f.tvwBox.SelectedNode)
+            f.ClearNavHistoryMenu.PerformClick()
+            Assert.False(f.BackMenu.Enabled Or f.ForwardMenu.Enabled)
+        Finally
+            SaveSetting("TR2008", "Options", "Language", "English")
+            f.Closefile(False)
+            f.Close()
+            Directory.Delete(Folder, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Job 11: Quick Help on the selected instruction, the shortcuts and the message parameter
+    ''' tables in the text box, and About.
+    ''' </summary>
+    <Fact>
+    Public Sub HelpMenu()
+        Dim Main As String = Cmex("Line.cmex")
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        SaveSetting("TR2008", "Options", "Language", "English")
+        Dim t As Timer = AnswerDialogs()
+        Dim Help As TR2008.frmHelp = Nothing
+        Try
+            f.Show()
+            Assert.True(f.OpenFile(Main))
+            f.tvwBox.SelectedNode = Instruction(f.tvwBox, 1, 4)
+            f.mnuQuickHelp.PerformClick()
+            Help = TR2008.My.MyProject.Forms.frmHelp
+            Application.DoEvents()
+            Assert.Equal("Move X ##", Help.lstInstructions.SelectedItem)
+            Assert.StartsWith("Move X ## (ASCII = X##)", Help.txtHelp.Text)
+
+            f.mnuShortcuts.PerformClick()
+            Assert.Matches("Ctrl\+L\t+File - Program Listing", f.txtBox.Text)
+            f.mnuParameterInMessage.PerformClick()
+            Assert.Contains("Position index 45 corresponds to 'j'", f.txtBox.Text)
+
+            f.mnuAbout.PerformClick()
+            Assert.Equal(1, MessageBoxes)
+            Assert.Contains("Tool for programming Dralalia Robots", TR2008.My.MyProject.Forms.frmAbout.lblInfo.Text)
+        Finally
+            t.Dispose()
+            If Help IsNot Nothing Then Help.Close()
             f.Closefile(False)
             f.Close()
             Directory.Delete(Folder, True)
