@@ -417,6 +417,17 @@ Partial Public Class frmMain
         End If
     End Sub
 
+    'Receive every robot and lift-out of the machine, each kept as its received file
+    Private Sub mnuImportMachine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuImportMachine.Click
+        If CheckForLogger() Then
+            txtBox.Text = ""
+            For Each obj As XmlElement In gDoc.SelectNodes("Machine/Robot | Machine/Liftout")
+                tvwBox.SelectedNode = NodePerXML.Item(obj)
+                Programmer_PC(True)
+            Next
+        End If
+    End Sub
+
     'Communicate with the controller, backup old one, program robot to have new one and delete old one from robot's memory
     Private Sub cmdPC_PRG_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPCProgrammer.Click, cmdPC_PRG.Click
         If CheckForLogger() Then

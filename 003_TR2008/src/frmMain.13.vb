@@ -273,6 +273,11 @@ Partial Public Class frmMain
         NewRevision()
     End Sub
     '
+    Private Sub mnuRemoveLatestRevision_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuRemoveLatestRevision.Click
+        ' Remove the open latest revision and go back to the file it was made from
+        RemoveLatestRevision()
+    End Sub
+    '
     Private Sub cmdLock_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdLock.Click
         'File is about ready changed to new future revision, wanted features should be checked off
         LockFile()
@@ -404,6 +409,51 @@ Partial Public Class frmMain
         'Getting caption for root and file name
         tvwBox.Nodes(0).Text = GetNodeCaption(tvwBox.Nodes(0), Nothing, Nothing)
         '
+        '
+        ToggleBackcolor()
+        '
+        EnableControls()
+        '
+    End Sub
+    '
+    Private Sub RemoveLatestRevision()
+        '
+        Dim Path As String
+        Dim LatestRev As String
+        Dim xMachine As XmlElement
+        '
+        If gDoc Is Nothing Then Exit Sub
+        '
+        ' Only the unlocked file made by NewRevision can be removed
+        If gLocked = True Then Exit Sub
+        '
+        If Meridian Then Exit Sub
+        '
+        xMachine = gDoc.GetElementsByTagName("Machine").Item(0)
+        If Not xMachine.HasAttribute("Revision") Then Exit Sub
+        '
+        Path = CurrentPath()
+        If InStr(fso.GetBaseName(Path), ".rev", CompareMethod.Text) = 0 Then Exit Sub
+        '
+        'Is it the latest revision?
+        LatestRev = ""
+        If CInt(xMachine.GetAttribute("Revision")) <> FirstFreeRevision(Path, LatestRev) - 1 Then Exit Sub
+        '
+        If MsgBox(mnuRemoveLatestRevision.Text & "?" & vbCrLf & Path, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, mnuRemoveLatestRevision.Text) <> MsgBoxResult.Yes Then Exit Sub
+        '
+        'Remove the file and open the revision before it
+        Closefile(False)
+        fso.DeleteFile(Path)
+        RemoveFromRecent(Path)
+        For Each MI As ToolStripItem In mnuFile.DropDownItems
+            If Mid(MI.Text.ToLower, 4).Trim = Path.ToLower.Trim Then
+                mnuFile.DropDownItems.Remove(MI)
+                Exit For
+            End If
+        Next
+        FirstFreeRevision(Path, LatestRev)
+        OpenFile(LatestRev, Nothing)
+        AddToRecent(LatestRev)
         '
         ToggleBackcolor()
         '

@@ -718,7 +718,7 @@ Partial Public Class frmMain
 #End Region
 
 
-    Private Sub tmrRefresh_Tick(sender As Object, e As System.EventArgs) Handles tmrRefresh.Tick
+    Private Sub tmrRefresh_Tick(sender As Object, e As System.EventArgs) Handles tmrRefresh.Tick, StatusDate.Click
         Try
             ' Skipped while a transmission is running; any error in the tick is ignored.
             If TransMissionOngoing Then Exit Sub

@@ -292,6 +292,15 @@ Partial Public Class frmMain
       txtBox.Text = out
    End Sub
 
+   Private Sub UseMoveInstructions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUseMoveInstructions.Click
+      ' Shown only for a project that uses move instead of moves instructions
+      Dim out As String
+      out = gTR("'Use Move Instructions' setting is active in this project")
+      out &= vbNewLine & gTR("The robots use move instead of moves instructions")
+      out &= vbNewLine & gTR("The parameters marked * in Parameter in Message are obsolete")
+      txtBox.Text = out
+   End Sub
+
 
 #Region "selezione di un nodo in Tree"
    Private Sub tvwImp_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwImp.AfterSelect

@@ -619,7 +619,6 @@ Partial Class frmMain
         Me.mnuImportMachine.Name = "mnuImportMachine"
         Me.mnuImportMachine.Size = New System.Drawing.Size(287, 22)
         Me.mnuImportMachine.Text = "Import contents of the machine"
-        Me.mnuImportMachine.Visible = False
         '
         'ToolStripMenuItem13
         '

@@ -99,6 +99,18 @@ Public Class TransferTests
         Directory.Delete(Folder, True)
     End Sub
 
+    ''' <summary>
+    ''' Writes a copy of Line.cmex under another name, with each pair of texts replaced.
+    ''' </summary>
+    Private Function WriteCopy(ByVal Name As String, ByVal ParamArray Pairs() As String) As String
+        Dim Text As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Line.cmex"))
+        For i As Integer = 0 To Pairs.Length - 1 Step 2
+            Text = Text.Replace(Pairs(i), Pairs(i + 1))
+        Next
+        File.WriteAllText(Path.Combine(Folder, Name), Text)
+        Return Path.Combine(Folder, Name)
+    End Function
+
     Private Function Robot(ByVal Number As String) As XmlElement
         Return TR2008.basXML.gDoc.SelectSingleNode("Machine/Robot[@Number='" & Number & "']")
     End Function
@@ -213,6 +225,78 @@ Public Class TransferTests
             Assert.Equal("checked", f.tvwBox.SelectedNode.ImageKey)
             f.mnuToggle.PerformClick()
             Assert.False(r.HasAttribute("Checked"))
+        Finally
+            CloseLine(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClickingTheStatusDateShowsTheTimeNow()
+        Dim f As TR2008.frmMain = OpenLine("Robot 01")
+        Try
+            f.StatusDate.Text = ""
+            f.StatusDate.PerformClick()
+            Assert.InRange(Date.Parse(f.StatusDate.Text), Now.AddSeconds(-5), Now)
+        Finally
+            CloseLine(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ImportContentsOfTheMachineKeepsTheProgramOfEachRobotAndLiftout()
+        Dim f As TR2008.frmMain = OpenLine("Robot 01")
+        Try
+            File.WriteAllLines(Path.Combine(Board, "replies.txt"), {
+                "A0 00", "A0 ""(RN30){"" 02 ""#01"" 02 ""X01"" 02 ""J\"" 0D ""*01Waiting"" 0D ""}"" 00 00",
+                "A2 00", "A2 ""(RC01F){"" 02 ""#02"" 02 ""X02"" 02 ""J\"" 0D ""*01Ready"" 0D ""}"" 00 00",
+                "80 00", "80 ""(L){"" 02 ""#01"" 02 ""Z05"" 02 ""J\"" 0D ""*01Up"" 0D ""}"" 00 00"})
+            Assert.True(f.mnuImportMachine.Enabled)
+            f.mnuImportMachine.PerformClick()
+            Assert.Equal({EscPercent, "A2 0A E0 03 03 1B 25 00 79 A0 FF FF", "80 0A E0 03 03 1B 25 00 7B A2 FF FF"}, Sent())
+            Dim Doc As XmlDocument = TR2008.basXML.gDoc
+            Assert.Equal("(RN30){Ö#01ÖX01ÖJ\" & vbCr & "*01Waiting" & vbCr & "}", Robot("01").SelectSingleNode("ReceivedFile").InnerText)
+            Assert.StartsWith("(RC01F){Ö#02", Robot("02").SelectSingleNode("ReceivedFile").InnerText)
+            Assert.StartsWith("(L){Ö#01ÖZ05", Doc.SelectSingleNode("Machine/Liftout/ReceivedFile").InnerText)
+            ' The programs themselves stay as they were.
+            Assert.Equal(2, Robot("01").SelectNodes("Programs/R").Count)
+        Finally
+            CloseLine(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RemoveLatestRevisionDeletesTheOpenRevisionAndReopensTheLockedFile()
+        Dim f As TR2008.frmMain = OpenLine("Robot 01")
+        Try
+            ' The two files that Lock and New revision leave behind.
+            WriteCopy("Plant.cmex", "Revision=""2"" Locked=""0""", "Revision=""0"" Locked=""1""")
+            Dim Rev1 As String = WriteCopy("Plant.Rev 1.cmex", "Revision=""2"" Locked=""0""", "Revision=""1"" Locked=""0""")
+            f.Closefile(False)
+            Assert.True(f.OpenFile(Rev1))
+            f.EnableControls()
+            Using New Answerer
+                f.mnuRemoveLatestRevision.PerformClick()
+            End Using
+            Assert.False(File.Exists(Rev1))
+            Assert.EndsWith("\Plant.cmex", TR2008.basXML.CurrentPath())
+            Assert.True(TR2008.basXML.gLocked)
+        Finally
+            CloseLine(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UseMoveInstructionsShowsOnlyForAProjectThatUsesThemAndTellsWhatThatMeans()
+        Dim f As TR2008.frmMain = OpenLine("Robot 01")
+        Try
+            Assert.False(f.mnuUseMoveInstructions.Available)
+            Dim Move As String = WriteCopy("Move.cmex", "<Project ", "<Project UseMoveInstructions=""1"" ")
+            f.Closefile(False)
+            Assert.True(f.OpenFile(Move))
+            f.EnableControls()
+            Assert.True(f.mnuUseMoveInstructions.Available)
+            f.mnuUseMoveInstructions.PerformClick()
+            Assert.StartsWith("'Use Move Instructions' setting is active", f.txtBox.Text)
         Finally
             CloseLine(f)
         End Try
