@@ -312,8 +312,9 @@ Module basXML
         If Not gDoc Is Nothing Then
             CurrentPath = gDoc.BaseURI
             CurrentPath = Replace(CurrentPath, "/", "\")
+            ' "file:///C:/x" keeps "C:\x"; "file:///x", a path with no drive letter, keeps its root "\x".
             If CurrentPath.StartsWith("file:\\\") Then
-                CurrentPath = Mid(CurrentPath, 9)
+                CurrentPath = Mid(CurrentPath, If(Mid(CurrentPath, 10, 1) = ":", 9, 8))
             End If
             If CurrentPath.StartsWith("file:\\") Then
                 CurrentPath = Mid(CurrentPath, 6)

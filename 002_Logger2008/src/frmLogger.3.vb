@@ -112,9 +112,8 @@ Partial Public Class frmLogger
                 LatestRecent = Mid(Recent(1).Text, 3).Trim
             End If
         Else
-            ' With no recent files the example installation beside the application folder is
-            ' offered.
-            LatestRecent = fso.GetParentFolderName(gAppPath) & "\Installations\Example.cmgx"
+            ' With no recent files the example installation in the application folder is offered.
+            LatestRecent = gAppPath & "\Installations\Example.cmgx"
         End If
         ' Any path that no longer exists becomes "", which callers treat as nothing to open.
         If Not fso.FileExists(LatestRecent) Then
