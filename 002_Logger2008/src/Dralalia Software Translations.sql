@@ -31,3 +31,4 @@ INSERT INTO Translations VALUES ('Programs', 'Programs', 'Programmes', 'Programa
 INSERT INTO Translations VALUES ('Messages', 'Messages', 'Messages', 'Mensajes', 'Messaggi');
 INSERT INTO Translations VALUES ('Password', 'Password', 'Mot de passe', 'Contraseña', 'Password');
 INSERT INTO Translations VALUES ('Cancel', 'Cancel', 'Annuler', 'Cancelar', 'Annulla');
+INSERT INTO Translations VALUES ('Master Baskets', 'Master Baskets', 'Paniers maîtres', 'Cestas maestras', 'Cesti master');
