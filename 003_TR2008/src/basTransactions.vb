@@ -42,7 +42,7 @@ Module basTransactions
     End Sub
 
     Public Sub ChangeTransaction(ByVal xe As XmlElement, ByVal n As TreeNode, ByVal xa As XmlAttribute, ByVal OldValue As String, ByVal NewValue As String)
-        Record(New clsTransaction With {.Type = "Change", .Element = xe, .Node = n, .Attribute = xa, .OldValue = OldValue, .NewValue = NewValue, .xmlParent = xe.ParentNode, .Caption = n.Text})
+        Record(New clsTransaction With {.Type = "Change", .Element = xe, .Node = n, .Attribute = xa, .OldValue = OldValue, .NewValue = NewValue, .xmlParent = TryCast(xe.ParentNode, XmlElement), .Caption = n.Text})
     End Sub
 
     Private Sub Record(ByVal t As clsTransaction)
