@@ -91,4 +91,29 @@ Public Class DocumentJobsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Lock marks the file Locked="1" on disk; New Revision then writes the next free
+    ''' "&lt;base&gt;.Rev N.cmex", unlocked, and opens it.
+    ''' </summary>
+    <Fact>
+    Public Sub LockThenNewRevisionWritesTheNextRevisionUnlocked()
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        Try
+            Dim Cmex As String = OpenLine(f)
+            ' Line.cmex is revision 2, so its revisions 1 and 2 stand beside it.
+            File.Copy(Cmex, Path.Combine(Folder, "Line.Rev 1.cmex"))
+            Dim Rev2 As String = Path.Combine(Folder, "Line.Rev 2.cmex")
+            File.Copy(Cmex, Rev2)
+            Assert.True(f.OpenFile(Rev2))
+            CallPrivate(f, "LockFile")
+            Assert.Equal("1", XDocument.Load(Rev2).Root.@Locked)
+            CallPrivate(f, "NewRevision")
+            Dim Rev3 As XDocument = XDocument.Load(Path.Combine(Folder, "Line.Rev 3.cmex"))
+            Assert.Equal({"3", "0"}, {Rev3.Root.@Revision, Rev3.Root.@Locked})
+            Assert.Equal("Machine Line 7 Revision 3", f.tvwBox.Nodes(0).Text)
+        Finally
+            CloseAll(f)
+        End Try
+    End Sub
+
 End Class
