@@ -779,13 +779,13 @@ Public Class frmEdit
     End Sub
 
     Private Sub mnuCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCancel.Click
-        ' These menu items send keys so that the Escape and Home handling in the key handlers
-        ' serves both paths. This relies on KeyPreview being set.
-        System.Windows.Forms.SendKeys.Send("{ESC}")
+        ' These menu items run the Escape and Home handling of the key handlers, so that it
+        ' serves both paths (Mono's SendKeys does not reach the form from a menu click).
+        Form_KeyPress(Me, New KeyPressEventArgs(Chr(27)))
     End Sub
 
     Private Sub mnuNewInstruction_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuNewInstruction.Click
-        System.Windows.Forms.SendKeys.Send("{HOME}")
+        frmEdit_KeyDown(Me, New KeyEventArgs(Keys.Home))
     End Sub
 
     Private Sub frmEdit_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown

@@ -366,6 +366,10 @@ Partial Public Class frmMain
         ' These menu items are shared by every context menu. Adding them here moves them out of
         ' any menu built earlier, and their Checked and Enabled states are set again for the
         ' current node on each call.
+        ' Mono leaves an item in its old menu when another menu adds it, so it is taken out first.
+        For Each SharedItem As ToolStripItem In New ToolStripItem() {mnuNote, mnuExpandNotes, mnuRemoveNotes, mnuReminder, mnuExpandReminders, mnuRemoveReminders}
+            If SharedItem.Owner IsNot Nothing Then SharedItem.Owner.Items.Remove(SharedItem)
+        Next
         Menu.Items.Add(mnuNote)
         mnuNote.Checked = (x.GetAttribute("Note").Length > 0)
         Menu.Items.Add(mnuExpandNotes)

@@ -29,21 +29,72 @@ Public Class DocumentJobsTests
         Return GetType(TR2008.frmMain).GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Args)
     End Function
 
-    ''' <summary>Answers the next InputBoxes with the given values, in order, as a person types them.</summary>
-    Private Shared Sub Answer(ParamArray Values() As String)
-        Dim Queue As New Queue(Of String)(Values)
+    ''' <summary>
+    ''' Answers the next dialogs, in order, as a person would: a text is typed into an InputBox and
+    ''' confirmed, or names the button to press in a MsgBox; an Action works the dialog itself.
+    ''' </summary>
+    Private Shared Sub Answer(ParamArray Replies() As Object)
+        Dim Queue As New Queue(Of Object)(Replies)
+        Dim Done As New HashSet(Of Form)
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each Box As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                   If TypeOf Box Is TR2008.frmMain OrElse Not Box.Visible OrElse Done.Contains(Box) OrElse Queue.Count = 0 Then Continue For
                                    Dim Input As TextBox = Box.Controls.OfType(Of TextBox).FirstOrDefault
-                                   If Input Is Nothing OrElse Box.AcceptButton Is Nothing OrElse Queue.Count = 0 Then Continue For
-                                   Input.Text = Queue.Dequeue
-                                   Box.AcceptButton.PerformClick()
+                                   ' An InputBox is ready once its OK button is set.
+                                   If Input IsNot Nothing AndAlso Box.AcceptButton Is Nothing Then Continue For
+                                   Done.Add(Box)
+                                   Dim Reply As Object = Queue.Dequeue
+                                   If TypeOf Reply Is Action(Of Form) Then
+                                       CType(Reply, Action(Of Form))(Box)
+                                   ElseIf Input IsNot Nothing Then
+                                       Input.Text = Reply
+                                       Box.AcceptButton.PerformClick()
+                                   Else
+                                       AllControls(Box).OfType(Of Button).First(Function(b) b.Text = Reply).PerformClick()
+                                   End If
                                Next
                                If Queue.Count = 0 Then t.Dispose()
                            End Sub
         t.Start()
     End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
+    ''' <summary>Builds the right-click menu of a node, as Tree_MouseDown does, and clicks the item the captions lead to.</summary>
+    Private Shared Sub ClickPopup(f As TR2008.frmMain, n As TreeNode, ParamArray Captions() As String)
+        f.tvwBox.SelectedNode = n
+        Dim Items As ToolStripItemCollection = CType(CallPrivate(f, "PreparePopup", n), ContextMenuStrip).Items
+        Dim Item As ToolStripMenuItem = Nothing
+        For Each Caption As String In Captions
+            Item = Items.OfType(Of ToolStripMenuItem).First(Function(i) i.Text.StartsWith(Caption))
+            Items = Item.DropDownItems
+        Next
+        Item.PerformClick()
+    End Sub
+
+    Private Shared Function Xml(n As TreeNode) As Xml.XmlElement
+        Return CType(n.Tag, TR2008.clsNodeInfo).XMLelement
+    End Function
+
+    ''' <summary>Calls a private method of another form, as its own event would.</summary>
+    Private Shared Function CallOn(o As Object, Name As String, ParamArray Args() As Object) As Object
+        Return o.GetType.GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(o, Args)
+    End Function
+
+    Private Shared Sub SetField(o As Object, Name As String, Value As Object)
+        o.GetType.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(o, Value)
+    End Sub
+
+    ''' <summary>The Wash program of robot 01 in Line.cmex, expanded.</summary>
+    Private Shared Function Wash(f As TR2008.frmMain) As TreeNode
+        Dim n As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(x) x.Text = "Programs (2)").Nodes(0)
+        n.EnsureVisible()
+        n.Expand()
+        Return n
+    End Function
 
     ''' <summary>
     ''' File > New: the template from Installations gets the robots and lift-outs typed in, is
@@ -111,6 +162,67 @@ Public Class DocumentJobsTests
             Dim Rev3 As XDocument = XDocument.Load(Path.Combine(Folder, "Line.Rev 3.cmex"))
             Assert.Equal({"3", "0"}, {Rev3.Root.@Revision, Rev3.Root.@Locked})
             Assert.Equal("Machine Line 7 Revision 3", f.tvwBox.Nodes(0).Text)
+        Finally
+            CloseAll(f)
+        End Try
+    End Sub
+
+
+    ''' <summary>
+    ''' Properties: the robot type comes from Robot Data.cmb and resets the grip to that type's
+    ''' first; a new description is typed in and passed on to the instructions that use it.
+    ''' </summary>
+    <Fact>
+    Public Sub PropertiesChangeRobotTypeAndDescription()
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        Try
+            OpenLine(f)
+            Dim Robot As TreeNode = f.tvwBox.Nodes(0).Nodes(1)
+            ClickPopup(f, Robot, "Properties", "T = ", "RC01")
+            Assert.Equal({"RC01", TR2008.RobotGrips("RC01")(1).ToString}, {Xml(Robot).GetAttribute("T"), Xml(Robot).GetAttribute("Grip")})
+            Assert.Equal("RC01", GetSetting("TR2008", "LastUsed", "Robot Type"))
+            Dim Input01 As TreeNode = Robot.Nodes(0).Nodes(0).Nodes(0)
+            ' The instruction that uses input 01 gets the new description too, once confirmed.
+            Answer("Basket on table", "Yes")
+            ClickPopup(f, Input01, "Properties", "D = ")
+            Assert.Equal("Basket on table", Xml(Input01).GetAttribute("D"))
+            Assert.Equal("Basket on table", Xml(Wash(f).Nodes(2)).GetAttribute("C"))
+        Finally
+            CloseAll(f)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Edit opens frmEdit on the instruction: a value typed in its argument box and OK rewrite
+    ''' the instruction; Cancel leaves it; Insert asks for a new instruction from the list.
+    ''' </summary>
+    <Fact>
+    Public Sub EditInFrmEditChangesCancelsAndInserts()
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        Try
+            OpenLine(f)
+            Dim Speed As TreeNode = Wash(f).Nodes(3)
+            Answer(New Action(Of Form)(Sub(Box)
+                                           Dim Argument As TextBox = AllControls(Box).OfType(Of TextBox).First(Function(x) x.Tag IsNot Nothing)
+                                           Argument.Focus()
+                                           Argument.Text = "4"
+                                           CType(Box, TR2008.frmEdit).mnuOK.PerformClick()
+                                       End Sub),
+                   New Action(Of Form)(Sub(Box) CType(Box, TR2008.frmEdit).mnuCancel.PerformClick()))
+            ClickPopup(f, Speed, "Edit")
+            Assert.Equal("S4", Xml(Speed).GetAttribute("A"))
+            ClickPopup(f, Speed, "Edit")
+            Assert.Equal("S4", Xml(Speed).GetAttribute("A"))
+            Assert.StartsWith(" Speed 4", Wash(f).Nodes(3).Text)
+
+            Answer(New Action(Of Form)(Sub(Box)
+                                           CType(Box, TR2008.frmEdit).mnuNewInstruction.PerformClick()
+                                           SetField(Box, "CurrentInstructionItem", CType(Box, TR2008.frmEdit).lstCode.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Empty Instruction"))
+                                           CallOn(Box, "CodeChange")
+                                       End Sub))
+            ClickPopup(f, Wash(f).Nodes(6), "Insert")
+            Assert.Equal(12, Wash(f).Nodes.Count)
+            Assert.Equal("§", Xml(Wash(f).Nodes(6)).GetAttribute("A"))
         Finally
             CloseAll(f)
         End Try
