@@ -274,7 +274,7 @@ Public Class frmFlags
             For Each Robot As XmlElement In c
                 GetFlags.Add(Robot, New Dictionary(Of String, clsFlag))
                 For FlagIndex As Integer = 1 To 64
-                    GetFlags(Robot).Add(FlagIndex.ToString("00"), New clsFlag(Robot, FlagIndex.ToString("00")))
+                    GetFlags.Item(Robot).Add(FlagIndex.ToString("00"), New clsFlag(Robot, FlagIndex.ToString("00")))
                 Next
             Next
         Next

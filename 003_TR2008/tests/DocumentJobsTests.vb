@@ -228,4 +228,36 @@ Public Class DocumentJobsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Add a flag to robot 01 (two robots: frmFlags "Select" gives the index, then the
+    ''' description is typed; it is shared with no other unit), Remove an instruction after the confirmation, Change Index of an
+    ''' output.
+    ''' </summary>
+    <Fact>
+    Public Sub AddRemoveAndChangeIndex()
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        Try
+            OpenLine(f)
+            Dim Descriptions As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes(0)
+            Answer(New Action(Of Form)(Sub(Box)
+                                           Dim Flags As TR2008.frmFlags = Box
+                                           SetField(Flags, "CurrLi", Flags.lstFlags.Items(0))
+                                           CallOn(Flags, "lstFlags_DoubleClick", Flags.lstFlags, EventArgs.Empty)
+                                       End Sub), "Tank 1 free", "")
+            ClickPopup(f, Descriptions.Nodes(2), "Add", "")
+            Assert.Equal({"01 Tank 1 free", "05 Tank 3 free"}, Xml(Descriptions.Nodes(2)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("X") & " " & x.GetAttribute("D")).ToArray)
+
+            Answer("Yes")
+            ClickPopup(f, Wash(f).Nodes(8), "Remove")
+            Assert.Equal(10, Wash(f).Nodes.Count)
+            Assert.Null(Xml(Wash(f)).SelectSingleNode("I[@A=""'30""]"))
+
+            Answer("05")
+            ClickPopup(f, Descriptions.Nodes(1).Nodes(1), "Change Index")
+            Assert.Equal({"01", "05"}, Xml(Descriptions.Nodes(1)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("X")).ToArray)
+        Finally
+            CloseAll(f)
+        End Try
+    End Sub
+
 End Class
