@@ -260,4 +260,74 @@ Public Class DocumentJobsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Comment (typed in), Commented, a Note written in frmInput, a Reminder, and Locate Routine
+    ''' on a call, all from the instruction's right-click menu.
+    ''' </summary>
+    <Fact>
+    Public Sub CommentNoteReminderAndLocateRoutine()
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        Try
+            OpenLine(f)
+            Dim Move As TreeNode = Wash(f).Nodes(6)
+            Answer("Over tank 3")
+            ClickPopup(f, Move, "Comment")
+            ClickPopup(f, Move, "Commented")
+            Answer(New Action(Of Form)(Sub(Box)
+                                           CType(Box, TR2008.frmInput).txtBox.Text = "Check the height"
+                                           CType(Box, TR2008.frmInput).cmdOK.PerformClick()
+                                       End Sub))
+            ClickPopup(f, Move, "Note")
+            ClickPopup(f, Move, "Reminder")
+            Assert.Equal({"Over tank 3", "1", "Check the height", "1"},
+                         {"C", "Commented", "Note", "Reminder"}.Select(Function(a) Xml(Move).GetAttribute(a)).ToArray)
+
+            Wash(f).Collapse()
+            ClickPopup(f, Wash(f).Nodes(5), "Locate Routine")
+            Dim Routine As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(x) x.Text = "Subroutines (1)").Nodes(0).Nodes(0)
+            Assert.Equal("<01", Xml(Routine).GetAttribute("A"))
+            Assert.True(Routine.IsVisible)
+        Finally
+            CloseAll(f)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Copy then paste before another instruction, cut then paste (a move), and a drag with Ctrl
+    ''' held: DragOver shows the CopyBefore cursor and the drop copies the node before the target.
+    ''' </summary>
+    <Fact>
+    Public Sub CopyCutPasteAndDragDrop()
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        Try
+            OpenLine(f)
+            f.tvwBox.SelectedNode = Wash(f).Nodes(4)
+            CallPrivate(f, "CopyNodeToClipBoard", f.tvwBox, EventArgs.Empty)
+            f.tvwBox.SelectedNode = Wash(f).Nodes(7)
+            CallPrivate(f, "PasteNodeFromClipBoard", f.tvwBox, EventArgs.Empty)
+            Assert.Equal({"#01", "*01", "I01", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "P01", "J"},
+                         Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
+
+            f.tvwBox.SelectedNode = Wash(f).Nodes(2)
+            CallPrivate(f, "CutNodeToClipBoard", f.tvwBox, EventArgs.Empty)
+            f.tvwBox.SelectedNode = Wash(f).Nodes(10)
+            CallPrivate(f, "PasteNodeFromClipBoard", f.tvwBox, EventArgs.Empty)
+            Assert.Equal({"#01", "*01", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "I01", "P01", "J"},
+                         Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
+
+            Dim Target As TreeNode = Wash(f).Nodes(2)
+            Target.EnsureVisible()
+            Dim At As Drawing.Point = f.tvwBox.PointToScreen(New Drawing.Point(Target.Bounds.X + 5, Target.Bounds.Y + 5))
+            Dim Drag As New DragEventArgs(New DataObject(Wash(f).Nodes(8)), 8, At.X, At.Y, DragDropEffects.Move, DragDropEffects.Move)
+            CallPrivate(f, "tvwBox_DragOver", f.tvwBox, Drag)
+            Assert.NotEqual(Cursors.Default, f.tvwBox.Cursor)
+            Assert.NotEqual(Cursors.No, f.tvwBox.Cursor)
+            CallPrivate(f, "tvwBox_DragDrop", f.tvwBox, Drag)
+            Assert.Equal({"#01", "*01", "'30", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "I01", "P01", "J"},
+                         Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
+        Finally
+            CloseAll(f)
+        End Try
+    End Sub
+
 End Class
