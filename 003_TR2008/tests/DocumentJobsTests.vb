@@ -330,4 +330,47 @@ Public Class DocumentJobsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Undo and Redo take back and redo a comment change and a removal; frmHistory lists them,
+    ''' a double-click on its first line undoes everything, and Clear History empties the list.
+    ''' </summary>
+    <Fact>
+    Public Sub UndoRedoAndHistory()
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        Dim History As TR2008.frmHistory = Nothing
+        Try
+            OpenLine(f)
+            Dim Move As Xml.XmlElement = Xml(Wash(f).Nodes(6))
+            Answer("Over tank 3", "Yes")
+            ClickPopup(f, Wash(f).Nodes(6), "Comment")
+            ClickPopup(f, Wash(f).Nodes(8), "Remove")
+            Assert.Equal(10, Wash(f).Nodes.Count)
+
+            ' The refresh timer enables the menus; it runs here before each click.
+            f.EnableControls()
+            f.mnuUndo.PerformClick()
+            Assert.Equal(11, Wash(f).Nodes.Count)
+            Assert.Equal("'30", Xml(Wash(f).Nodes(8)).GetAttribute("A"))
+            f.EnableControls()
+            f.mnuUndo.PerformClick()
+            Assert.Equal("Tank 3", Move.GetAttribute("C"))
+            f.EnableControls()
+            f.mnuRedo.PerformClick()
+            Assert.Equal("Over tank 3", Move.GetAttribute("C"))
+
+            f.mnuHistory.PerformClick()
+            History = TR2008.My.MyProject.Forms.frmHistory
+            Assert.Equal(3, History.tvwBox.Nodes.Count)
+            History.tvwBox.SelectedNode = History.tvwBox.Nodes(0)
+            CallOn(History, "tvwBox_DoubleClick", History.tvwBox, EventArgs.Empty)
+            Assert.Equal("Tank 3", Move.GetAttribute("C"))
+            Assert.Equal(-1, TR2008.CurrentUndoIndex)
+            History.cmdClear.PerformClick()
+            Assert.Empty(TR2008.UndoRedos)
+        Finally
+            If History IsNot Nothing AndAlso History.Visible Then History.Close()
+            CloseAll(f)
+        End Try
+    End Sub
+
 End Class
