@@ -167,11 +167,11 @@ Module basNodeAdderRemover
                     ' A number is accepted only when it does not exceed the count of machines of
                     ' that type.
                     If gDoc.GetElementsByTagName(Rtype).Count >= Val(Mid(Rnum, 2)) Then
-                        xr = CType(gDoc.SelectSingleNode("Machine/" & Rtype & "[@Number='" & Mid(Rnum, 2) & "']"), XmlElement)
+                        xd = gDoc.SelectSingleNode("Machine/" & Rtype & "[@Number='" & Mid(Rnum, 2) & "']")
                         ' The machine being edited is skipped. Machines already holding this flag
                         ' index are listed but not changed.
                         If Not Rnum = CurrentRoutine Then
-                            If xr.SelectSingleNode("Descriptions/Flags/D[@X='" & fi & "']") Is Nothing Then
+                            If xd.SelectSingleNode("Descriptions/Flags/D[@X='" & fi & "']") Is Nothing Then
                                 If Not lstNew.Contains(Rnum) Then lstNew.Add(Rnum)
                             Else
                                 If Not lstAllReady.Contains(Rnum) Then lstAllReady.Add(Rnum)
@@ -261,17 +261,17 @@ Module basNodeAdderRemover
                             xr = CType(gDoc.SelectSingleNode("Machine/" & Rtype & "[@Number='" & Mid(Rnum, 2) & "']"), XmlElement)
                             xd = xr.SelectSingleNode("Programs/R[@X='65']")
                             If xd Is Nothing Then
-                                xp = CreateAndAddNode(fl, CType(xr.FirstChild, XmlElement), n.Parent.Parent.FirstNode, "65")
+                                xp = CreateAndAddNode(fl, CType(xr.FirstChild, XmlElement), NodePerXML.Item(CType(xr.FirstChild, XmlElement)), "65")
                                 lstXmlElm.Add(xp)
                             Else
                                 xp = CType(xd, XmlElement)
                             End If
-                            If xr.Name = "Robot" Then
+                            If XMLPerNode(n.Parent.Parent).Name = "Robot" Then
                                 CurrentRoutine = "G"
                             Else
                                 CurrentRoutine = "."
                             End If
-                            CurrentRoutine &= fi & "-" & xr.GetAttribute("Number")
+                            CurrentRoutine &= fi & "-" & XMLPerNode(n.Parent.Parent).GetAttribute("Number")
                             xd2 = gDoc.CreateElement("I")
                             xd2.SetAttribute("A", CurrentRoutine)
                             xd2.SetAttribute("C", Desc)

@@ -330,9 +330,9 @@ Partial Public Class frmMain
 
         If e.Control Then
             If e.Shift Then 'CTRL|SHIFT|xxxx shortcuts
-                ' KeyValue is the virtual key code, so letters arrive as upper-case characters
+                ' KeyCode is the virtual key code without the modifiers, so letters arrive as upper-case characters
                 ' regardless of Caps Lock.
-                HandleShiftControlShortCut(n, Chr(e.KeyValue))
+                HandleShiftControlShortCut(n, Chr(e.KeyCode))
 
             Else            'only CTRL|xxxx shortcuts
                 Select Case e.KeyCode
@@ -458,7 +458,7 @@ Partial Public Class frmMain
             ' This is reset on every Ctrl combination before any Ctrl+Shift shortcut runs.
             HandleKeystroke = False 'TURN OFF FLAG USED BY HANDSHAKING WITH TVWbOX.AFTERSELECT PROCEDURE
             If e.Shift Then
-                HandleShiftControlShortCutImport(n, Chr(e.KeyValue))
+                HandleShiftControlShortCutImport(n, Chr(e.KeyCode))
             End If
 
         ElseIf e.Shift Then

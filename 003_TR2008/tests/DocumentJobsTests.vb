@@ -181,7 +181,7 @@ Public Class DocumentJobsTests
             ClickPopup(f, Robot, "Properties", "T = ", "RC01")
             Assert.Equal({"RC01", TR2008.RobotGrips("RC01")(1).ToString}, {Xml(Robot).GetAttribute("T"), Xml(Robot).GetAttribute("Grip")})
             Assert.Equal("RC01", GetSetting("TR2008", "LastUsed", "Robot Type"))
-            Dim Input01 As TreeNode = Robot.Nodes(0).Nodes(0).Nodes(0)
+            Dim Input01 As TreeNode = Robot.Nodes(7).Nodes(0).Nodes(0)
             ' The instruction that uses input 01 gets the new description too, once confirmed.
             Answer("Basket on table", "Yes")
             ClickPopup(f, Input01, "Properties", "D = ")
@@ -230,7 +230,8 @@ Public Class DocumentJobsTests
 
     ''' <summary>
     ''' Add a flag to robot 01 (two robots: frmFlags "Select" gives the index, then the
-    ''' description is typed; it is shared with no other unit), Remove an instruction after the confirmation, Change Index of an
+    ''' description is typed; it is shared with robot 02 both ways, which puts its G instruction in
+    ''' routine 65 of each robot), Remove an instruction after the confirmation, Change Index of an
     ''' output.
     ''' </summary>
     <Fact>
@@ -238,14 +239,15 @@ Public Class DocumentJobsTests
         Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
         Try
             OpenLine(f)
-            Dim Descriptions As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes(0)
+            Dim Descriptions As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes(7)
             Answer(New Action(Of Form)(Sub(Box)
                                            Dim Flags As TR2008.frmFlags = Box
                                            SetField(Flags, "CurrLi", Flags.lstFlags.Items(0))
                                            CallOn(Flags, "lstFlags_DoubleClick", Flags.lstFlags, EventArgs.Empty)
-                                       End Sub), "Tank 1 free", "")
+                                       End Sub), "Tank 1 free", "R2", "Yes")
             ClickPopup(f, Descriptions.Nodes(2), "Add", "")
             Assert.Equal({"01 Tank 1 free", "05 Tank 3 free"}, Xml(Descriptions.Nodes(2)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("X") & " " & x.GetAttribute("D")).ToArray)
+            Assert.Equal({"G01-02", "G01-01"}, {1, 2}.Select(Function(r) Xml(f.tvwBox.Nodes(0).Nodes(r).Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(x) Xml(x).GetAttribute("X") = "65")).SelectSingleNode("I[starts-with(@A,'G')]/@A").Value).ToArray)
 
             Answer("Yes")
             ClickPopup(f, Wash(f).Nodes(8), "Remove")
