@@ -304,10 +304,8 @@ Partial Public Class frmMain
         'During the KeyDown Event Handler, this variable is true if the shift key is down
         Shift = False
         Control = False
-        ' These are true only when the modifier key itself is the key pressed. Modifiers held with
-        ' another key are read from e.Control and e.Shift.
-        Shift = e.KeyCode = Keys.ShiftKey
-        Control = e.KeyCode = Keys.ControlKey
+        Shift = e.Shift
+        Control = e.Control
 
         Dim Selected As New List(Of TreeNode)
         If e.KeyCode = Keys.Escape Then
@@ -436,8 +434,8 @@ Partial Public Class frmMain
         'During the KeyDown Event Handler, this variable is true if the shift key is down
         Shift = False
         Control = False
-        Shift = e.KeyCode = Keys.ShiftKey
-        Control = e.KeyCode = Keys.ControlKey
+        Shift = e.Shift
+        Control = e.Control
 
         Dim n As TreeNode = tvwImp.SelectedNode
         Dim a As XmlElement = Nothing

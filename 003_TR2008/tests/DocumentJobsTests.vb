@@ -333,6 +333,36 @@ Public Class DocumentJobsTests
     End Sub
 
     ''' <summary>
+    ''' Ctrl and Shift held, a left click marks each of two instructions; Ctrl+C copies both and Ctrl+V
+    ''' pastes both before the selected one. Ctrl+Shift+M jumps to the robot's Messages.
+    ''' </summary>
+    <Fact>
+    Public Sub MultiSelectCopiesEveryMarkedInstructionAndCtrlShiftJumps()
+        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
+        Try
+            OpenLine(f)
+            f.tvwBox.SelectedNode = Wash(f).Nodes(1)
+            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.ControlKey Or Keys.Control))
+            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.ShiftKey Or Keys.Shift Or Keys.Control))
+            For Each n As TreeNode In {Wash(f).Nodes(3), Wash(f).Nodes(4)}
+                CallPrivate(f, "tvwBox_MouseUp", f.tvwBox, New MouseEventArgs(MouseButtons.Left, 1, n.Bounds.X + 5, n.Bounds.Y + 5, 0))
+            Next
+            CallPrivate(f, "tvwBox_KeyUp", f.tvwBox, New KeyEventArgs(Keys.ShiftKey Or Keys.Control))
+            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.C Or Keys.Control))
+            f.tvwBox.SelectedNode = Wash(f).Nodes(8)
+            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.V Or Keys.Control))
+            Assert.Equal({"#01", "*01", "I01", "S3", "X01", "C01", "X02", "*02", "S3", "X01", "'30", "P01", "J"},
+                         Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
+
+            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.M Or Keys.Shift Or Keys.Control))
+            Assert.Equal("Messages", Xml(f.tvwBox.SelectedNode).Name)
+            Assert.Same(f.tvwBox.Nodes(0).Nodes(1), f.tvwBox.SelectedNode.Parent)
+        Finally
+            CloseAll(f)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Undo and Redo take back and redo a comment change and a removal; frmHistory lists them,
     ''' a double-click on its first line undoes everything, and Clear History empties the list.
     ''' </summary>
