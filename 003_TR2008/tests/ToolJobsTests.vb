@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Jobs 6 to 11 of the tools, import, help and option menus, each run on a copy of Line.cmex
 ''' through frmMain's own handlers.

@@ -1,5 +1,3 @@
-Imports System.Xml
-
 ''' <summary>
 ''' The transfer jobs of TR2008 through the USB stand-in: the board is attached while
 ''' DALTANOR_BOARD names a folder, every frame sent is written to sent.txt there, and each read
