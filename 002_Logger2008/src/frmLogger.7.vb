@@ -199,7 +199,7 @@ Partial Public Class frmLogger
         Dim Key As String = InputBox("Customer's application key", title)
         If Key.Length > 0 Then
             Dim lk As String = CreateLicence(Key)
-            LicenceKeySavedAsMessage(lk)
+            If lk.Length > 0 Then LicenceKeySavedAsMessage(lk) Else LicenceKeyNotMadeMessage()
         End If
     End Sub
 
@@ -502,6 +502,10 @@ legalKey:
         Dim msg As String = title & vbCrLf & "Licence Key: " & key
         msg &= vbCrLf & gTR("Saved as") & ": " & vbCrLf & LicName
         MyMsgBox(msg, MsgBoxStyle.Information, title)
+    End Sub
+    Friend Sub LicenceKeyNotMadeMessage()
+        Dim title As String = gTR("Logger Licence Key")
+        MyMsgBox(gTR("No licence key was made: Dralalia's private key is not on this PC") & vbCrLf & MakerKeyFile, MsgBoxStyle.Exclamation, title)
     End Sub
     Friend Sub FoundDralaliaLoggerLicenceMessage(ByVal Key As String)
         MyMsgBox(gTR("Found Dralalia Logger Licence.") & vbCrLf & Key, MsgBoxStyle.Information, mnuEnableLicence.Text)

@@ -10,4 +10,46 @@ Public Class LicenceTests
             Assert.False(gLicence)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CheckLicenceRefusesAKeySignedWithAnotherPrivateKey()
+        Using app As New TempAppPath, Other As New Security.Cryptography.RSACryptoServiceProvider(768)
+            Dim Key As String = BitConverter.ToString(Other.SignData(Text.Encoding.ASCII.GetBytes(GetLicenceKey()), "SHA256")).Replace("-", "")
+            Assert.False(CheckLicence(Key))
+            Assert.False(gLicence)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Logger Licence, shown in Dralalia mode, is given this PC's application key in its InputBox;
+    ''' without the maker's key file it shows one message and writes no file.
+    ''' </summary>
+    <Fact>
+    Public Sub LoggerLicenceWithoutTheMakersKeyFileMakesNoKey()
+        Assert.False(IO.File.Exists(MakerKeyFile))
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            IO.File.WriteAllText(IO.Path.Combine(app.Folder, "DralaliaMode.txt"), "")
+            frm.EnableControls()
+            LicenceApplication()
+            Dim Before() As String = IO.Directory.GetFiles(app.Folder)
+            Dim Shown As New List(Of Form)
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each Box As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                       If Box Is frm OrElse Not Box.Visible OrElse Box.AcceptButton Is Nothing OrElse Shown.Contains(Box) Then Continue For
+                                       Shown.Add(Box)
+                                       Dim Input As TextBox = Box.Controls.OfType(Of TextBox).FirstOrDefault
+                                       If Input IsNot Nothing Then Input.Text = GetLicenceKey()
+                                       Box.AcceptButton.PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            frm.mnuLicence.PerformClick()
+            t.Dispose()
+            Assert.Equal(2, Shown.Count)
+            Assert.IsType(Of frmMsgBox)(Shown(1))
+            Assert.Equal(Before, IO.Directory.GetFiles(app.Folder))
+        End Using
+    End Sub
 End Class
