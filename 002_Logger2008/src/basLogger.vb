@@ -1945,7 +1945,7 @@ Module basLogger
 
     Private Sub InterpretRobotInstruction(ByVal rob As TreeNode, ByVal m As String, ByVal TimeStamp As Date)
         Dim XmlInst As XmlElement = CType(rob.Tag, clsNodeInfo).XmlElement
-        Dim XmlCL As XmlElement = gDoc.DocumentElement("Installation").Item("Robot")
+        Dim XmlCL As XmlElement = gDoc.DocumentElement("Installation").GetElementsByTagName("Robot")(0)
         Dim s As String = Left$(m, 1)
         Dim cLiN As clsNodeInfo = CType(rob.Tag, clsNodeInfo)
         ' A "|nn" code is accepted once after "l00-00" has set WaitForPipe; any other "|nn" is

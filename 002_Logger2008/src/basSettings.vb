@@ -125,7 +125,7 @@ Module basSettings
         key = "Start Basket Printouts Silently"
         Settings.Add(key, New Setting(group, key, 0, "ZeroOrOne", 0, 1, "", "If 0, start Basket Printout Dialog with Ctrl+P or the Toolbar button", True))
 
-
+        group = "Main Form"
         key = "Main Form Refresh Interval"
         Settings.Add(key, New Setting(group, key, 1, "Integer", 1, 60, "second", "Enabling of controls and updating of graphical interface", False))
 
