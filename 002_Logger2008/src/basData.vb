@@ -1006,7 +1006,7 @@ Module basData
                 .Fields("BasketID").value = BasketID
                 .Fields("VisitID").value = VisitID
                 .Fields("InstrumentID").value = iid
-                .Fields("Instrument").value = NodesByNodeID(iid).Text
+                .Fields("Instrument").value = CType(NodesByNodeID(iid).Tag, clsNodeInfo).Text
                 Dim Max, Min, Average As Double
                 Dim Values As String
                 ' An instrument with no readings still gets a row, with Average, Max, Min and

@@ -1788,16 +1788,16 @@ Module basLogger
                             If missed Then t = "(" & t & ")"
                             ri.ReceivedTakesAndPuts.Add(t)
                             ' latestReadCode and BarcodeLabel are used by the first basket and
-                            ' then cleared, so any further basket at this position gets code 0 and
-                            ' no label.
+                            ' then cleared, so any further basket at this position keeps its own
+                            ' code and label.
                             For Each b In np.Baskets
-                                b.Code = latestReadCode
+                                If latestReadCode <> 0 Then b.Code = latestReadCode
                                 latestReadCode = 0
-                                b.BarcodeLabel = BarcodeLabel
-                                BarcodeLabel = ""
-                                If Len(b.BarcodeLabel) > 0 Then
+                                If Len(BarcodeLabel) > 0 Then
+                                    b.BarcodeLabel = BarcodeLabel
                                     SaveBarcode(b)
                                 End If
+                                BarcodeLabel = ""
                                 If PhysicalBasketNumber.Length > 0 Then
                                     b.Number = Val(PhysicalBasketNumber)
                                 End If

@@ -491,8 +491,9 @@ trm:                    r.MoveNext()
     Private Sub mnuVisits_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuVisits.Click
         Dim itm As ListViewItem = Nothing
         If lstBox.SelectedItems.Count > 0 Then itm = lstBox.SelectedItems.Item(0)
-        If itm IsNot Nothing AndAlso IsFormOpen("frmVisits") Then
-            ListVisits(itm)
+        If itm IsNot Nothing Then
+            ShowOrActivateForm(frmVisits)
+            frmVisits.LoadValues(Val(itm.Text), mnuName.Text)
         End If
     End Sub
     Private Sub PopupClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintout.Click, mnuVisits.Click, mnuName.Click
