@@ -30,7 +30,62 @@ Public Class TempAppPath
 
     Private Logger As frmLogger
 
+    ''' <summary>
+    ''' Attaches the stand-in board to the folder (DALTANOR_BOARD) and writes its replies.txt.
+    ''' </summary>
+    Public Sub AttachBoard(ParamArray Replies() As String)
+        Environment.SetEnvironmentVariable("DALTANOR_BOARD", Folder)
+        IO.File.WriteAllLines(IO.Path.Combine(Folder, "replies.txt"), Replies)
+    End Sub
+
+    ''' <summary>The frames sent to the board so far, one a line.</summary>
+    Public Function Sent() As String
+        Dim f As String = IO.Path.Combine(Folder, "sent.txt")
+        Return If(IO.File.Exists(f), IO.File.ReadAllText(f), "")
+    End Function
+
+    ''' <summary>
+    ''' Hands the replies to the board once it has given out the earlier ones, and waits until the
+    ''' polling thread has read them all.
+    ''' </summary>
+    Public Sub Poll(ParamArray Replies() As String)
+        Dim f As String = IO.Path.Combine(Folder, "replies.txt")
+        For Each l As String In {"", String.Join(Environment.NewLine, Replies)}
+            Dim sw As Stopwatch = Stopwatch.StartNew
+            Do While IO.File.Exists(f) AndAlso IO.File.ReadAllText(f).Trim.Length > 0
+                Assert.True(sw.ElapsedMilliseconds < 5000, "The polling thread does not read replies.txt")
+                Threading.Thread.Sleep(20)
+            Loop
+            If l.Length > 0 Then IO.File.WriteAllText(f, l & Environment.NewLine)
+        Next
+        Threading.Thread.Sleep(100)
+    End Sub
+
+    ''' <summary>Poll, then what tmrTreat runs: every packet read goes through TreatInput.</summary>
+    Public Sub Feed(ParamArray Replies() As String)
+        Poll(Replies)
+        Logger.TreatMessages()
+    End Sub
+
+    ''' <summary>Calls a private member of frmLogger, such as TryStartLogger (Start Logger).</summary>
+    Public Function Run(Name As String, ParamArray Args() As Object) As Object
+        Return GetType(frmLogger).GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Logger, Args)
+    End Function
+
+    ''' <summary>Answers the next dialog with that title, message box or form, once it shows.</summary>
+    Public Sub Answer(Title As String, Result As DialogResult)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                   If f.Text = Title Then t.Stop() : f.DialogResult = Result
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        If basLogger.TransMissionOngoing Then Run("StopLogger", True)
+        Environment.SetEnvironmentVariable("DALTANOR_BOARD", Nothing)
         If Logger IsNot Nothing Then
             Logger.CloseFile(True)
             Logger.Close()

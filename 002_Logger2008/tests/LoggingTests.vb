@@ -1,0 +1,56 @@
+''' <summary>
+''' Logging on the example installation, started behind the licence check with what Start Logger
+''' runs (TryStartLogger), over the stand-in board: replies.txt holds what the line sends.
+''' </summary>
+<Collection("gAppPath")>
+Public Class LoggingTests
+    ' The robot's two cell blocks, which the start asks for with ESC B.
+    Private Shared ReadOnly Cells() As String = {"A0 1B 42 30 00 80 80 80 80", "A0 1B 42 31 80 80 80 80"}
+
+    ' A robot text packet: STX text CR, NUL and the robot's counter.
+    Private Shared Function Robot(Text As String, Counter As Integer) As String
+        Return "A0 02 """ & Text & """ 0D 00 " & Counter.ToString("X2")
+    End Function
+
+    ' Every row a query gives, its fields joined with "|".
+    Private Shared Function Rows(Sql As String) As List(Of String)
+        Dim r As DAO.Recordset = gDB.OpenRecordset(Sql, DAO.RecordsetTypeEnum.dbOpenDynaset)
+        Rows = New List(Of String)
+        Do While Not r.EOF
+            Rows.Add(String.Join("|", r.Fields.Cast(Of DAO.Field).Select(Function(f) f.Value.ToString)))
+            r.MoveNext()
+        Loop
+    End Function
+
+    <Fact>
+    Public Sub StartSubscribesAndTreatsWhatTheLineSends()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            app.AttachBoard(Cells)
+            app.Run("TryStartLogger")
+            Assert.True(basLogger.TransMissionOngoing)
+            Assert.Contains("C0 09 E0 03 02 1B 50", app.Sent)
+            Assert.Contains("A0 09 E0 03 02 1B 50", app.Sent)
+            Assert.Contains("10 0B E0 03 04 3F 63 00 01", app.Sent)
+            ' Basket 1 is read with a label and code 5, loaded, and put in tank 1 (B), where a
+            ' value and an alarm come in.
+            app.Feed("A0 1B 47 52 00 01", "A0 1B 53 02 ""LBL001"" 00 02", Robot("l00-00", 3), Robot("|05", 4), Robot("[CA]", 5),
+                     Robot("*01", 6), Robot("[TA]", 7), Robot("[PB]", 8), "10 21 63 00 00 01 00 00 00 CC 41", "C0 20 20 20 41 20 00 03 01 00")
+            basValuesByID.SaveValues()
+            Assert.Equal("Robot 1 (Basket loaded)", RobotAndLiftoutNodesByAddress(160).Text)
+            Assert.Equal("Temperature tank 1 = 25.5 °C", NodesByBusId(1).Text)
+            ' Basket 2 has a label but no code: the take replays its C, which keeps the label.
+            app.Feed("C0 20 20 20 41 20 00 03 00 00", Robot("[TB]", 9), Robot("[PC]", 10), "A0 1B 53 02 ""LBL002"" 00 0B",
+                     Robot("[CA]", 12), Robot("[TA]", 13), Robot("[PB]", 14), Robot("[TC]", 15), Robot("[PD]", 16), Robot("[UD]", 17))
+            Assert.Equal("Latest Barcode = LBL002", frm.LatestBarcodeLabel.Text)
+            Dim b As Basket = gBaskets.Single
+            Assert.Equal({"Tank 1", "LBL002"}, {b.AtNode.Text, b.BarcodeLabel})
+            Assert.Equal({"5|LBL001", "0|LBL002"}, Rows("SELECT Code, Barcode FROM Baskets ORDER BY Counter"))
+            Assert.Equal({"1"}, Rows("SELECT Counter FROM Baskets WHERE Exited > 0"))
+            Assert.Equal({"5", "6"}, Rows("SELECT Post FROM Visits WHERE BasketID = 1 ORDER BY Counter"))
+            Assert.Equal({"Temperature tank 1|25.5", "Conductivity tank 2|"}, Rows("SELECT Instrument, Average FROM [Visit Values] ORDER BY VisitID"))
+            Assert.Equal({"Level low tank 1"}, Rows("SELECT Name FROM Alarms WHERE ResTime > 0"))
+            Assert.Equal({"1"}, Rows("SELECT Counter FROM Session WHERE [End] IS NULL"))
+        End Using
+    End Sub
+End Class
