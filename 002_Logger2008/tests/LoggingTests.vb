@@ -53,4 +53,32 @@ Public Class LoggingTests
             Assert.Equal({"1"}, Rows("SELECT Counter FROM Session WHERE [End] IS NULL"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub StopDrainsSavesAndClosesAndTheNextStartRestoresTheBaskets()
+        Using app As New TempAppPath
+            app.OpenExample()
+            app.AttachBoard(Cells)
+            app.Run("TryStartLogger")
+            Dim Desktop As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
+            Assert.True(IO.File.Exists(IO.Path.Combine(Desktop, "Logging.doNotRemove")))
+            app.Feed("A0 1B 53 02 ""LBL002"" 00 01", Robot("[CA]", 2), Robot("[TA]", 3), Robot("[PB]", 4))
+            ' Read but not treated when Stop is chosen: the take from tank 1 is drained first.
+            app.Poll(Robot("[TB]", 5))
+            Dim Before As Integer = app.Sent.Length
+            app.Answer("Stop Logger", DialogResult.Yes)
+            app.Run("Stop_Logger", Nothing, EventArgs.Empty)
+            Assert.False(basLogger.TransMissionOngoing)
+            Assert.Contains("A0 09 E0 03 02 1B 70", app.Sent.Substring(Before))
+            Assert.False(IO.File.Exists(IO.Path.Combine(Desktop, "Logging.doNotRemove")))
+            Assert.Empty(Rows("SELECT Counter FROM Session WHERE [End] IS NULL"))
+            Dim Saved As XElement = XDocument.Load(IO.Path.Combine(app.Folder, "SavedSituation.xml")).Root.<Basket>.Single
+            Assert.Equal({"8", "LBL002"}, {Saved.@AtNode, Saved.@BarcodeLabel})
+
+            app.AttachBoard(Cells)
+            app.Answer("Restore previous session?", DialogResult.Yes)
+            app.Run("TryStartLogger")
+            Assert.Equal({"Robot 1", "LBL002"}, {gBaskets.Single.AtNode.Text, gBaskets.Single.BarcodeLabel})
+        End Using
+    End Sub
 End Class
