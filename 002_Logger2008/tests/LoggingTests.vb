@@ -81,4 +81,31 @@ Public Class LoggingTests
             Assert.Equal({"Robot 1", "LBL002"}, {gBaskets.Single.AtNode.Text, gBaskets.Single.BarcodeLabel})
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PausedPollingLeavesTheBoardAloneAndDralaliaModeCommandsReachTheRobots()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            IO.File.WriteAllText(IO.Path.Combine(app.Folder, "DralaliaMode.txt"), "")
+            app.AttachBoard(Cells)
+            app.Run("TryStartLogger")
+            Dim Before As Integer = app.Sent.Length
+            app.Run("mnuPausePolling_Click", Nothing, EventArgs.Empty)
+            Assert.Contains("A0 09 E0 03 02 1B 70", app.Sent.Substring(Before))
+            app.AttachBoard(Robot("*01", 1))
+            Threading.Thread.Sleep(300)
+            Assert.NotEmpty(IO.File.ReadAllText(IO.Path.Combine(app.Folder, "replies.txt")))
+            Before = app.Sent.Length
+            app.Answer(frm.mnuPausePolling.Text, DialogResult.OK)
+            app.Run("mnuResumePolling_Click", Nothing, EventArgs.Empty)
+            Assert.Contains("A0 09 E0 03 02 1B 50", app.Sent.Substring(Before))
+            app.Feed()
+            Assert.Equal("Robot 1 (Basket loaded)", RobotAndLiftoutNodesByAddress(160).Text)
+            Before = app.Sent.Length
+            frm.mnuRefreshSubscriptions.PerformClick()
+            frm.mnuStepIPU.PerformClick()
+            Assert.Contains("A0 09 E0 03 02 1B 50", app.Sent.Substring(Before))
+            Assert.Contains("A0 0B E0 03 04 1B 01 47 0D", app.Sent.Substring(Before))
+        End Using
+    End Sub
 End Class
