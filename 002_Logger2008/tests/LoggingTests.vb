@@ -108,4 +108,29 @@ Public Class LoggingTests
             Assert.Contains("A0 0B E0 03 04 1B 01 47 0D", app.Sent.Substring(Before))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub BasketsAnalyzerPrintsAndListsTheVisitsOfALoggedBasket()
+        Using app As New TempAppPath
+            app.OpenExample()
+            app.AttachBoard(Cells)
+            app.Run("TryStartLogger")
+            app.Feed(Robot("[CA]", 1), Robot("[TA]", 2), Robot("[PB]", 3), Robot("[TB]", 4), Robot("[PC]", 5),
+                     Robot("[TC]", 6), Robot("[PD]", 7), Robot("[UD]", 8))
+            Dim Analyzer As frmBaskets = Logger2008.My.MyProject.Forms.frmBaskets
+            Try
+                Analyzer.Show()
+                Analyzer.lstBox.Items(0).Selected = True
+                Analyzer.mnuPrintout.PerformClick()
+                Dim Printout As String = IO.Directory.GetFiles(IO.Path.Combine(app.Folder, "Basket Reports")).Single
+                Assert.Contains("Tank 2", IO.File.ReadAllText(Printout))
+                Analyzer.mnuVisits.PerformClick()
+                Assert.Equal({"Tank 1", "Tank 2"}, Logger2008.My.MyProject.Forms.frmVisits.lstBox.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Finally
+                Logger2008.My.MyProject.Forms.frmVisits.Close()
+                Logger2008.My.MyProject.Forms.frmBrowser.Close()
+                Analyzer.Close()
+            End Try
+        End Using
+    End Sub
 End Class
