@@ -1788,16 +1788,16 @@ Module basLogger
                             If missed Then t = "(" & t & ")"
                             ri.ReceivedTakesAndPuts.Add(t)
                             ' latestReadCode and BarcodeLabel are used by the first basket and
-                            ' then cleared, so any further basket at this position gets code 0 and
-                            ' no label.
+                            ' then cleared, so any further basket at this position keeps its own
+                            ' code and label.
                             For Each b In np.Baskets
-                                b.Code = latestReadCode
+                                If latestReadCode <> 0 Then b.Code = latestReadCode
                                 latestReadCode = 0
-                                b.BarcodeLabel = BarcodeLabel
-                                BarcodeLabel = ""
-                                If Len(b.BarcodeLabel) > 0 Then
+                                If Len(BarcodeLabel) > 0 Then
+                                    b.BarcodeLabel = BarcodeLabel
                                     SaveBarcode(b)
                                 End If
+                                BarcodeLabel = ""
                                 If PhysicalBasketNumber.Length > 0 Then
                                     b.Number = Val(PhysicalBasketNumber)
                                 End If
@@ -1945,7 +1945,7 @@ Module basLogger
 
     Private Sub InterpretRobotInstruction(ByVal rob As TreeNode, ByVal m As String, ByVal TimeStamp As Date)
         Dim XmlInst As XmlElement = CType(rob.Tag, clsNodeInfo).XmlElement
-        Dim XmlCL As XmlElement = gDoc.DocumentElement("Installation").Item("Robot")
+        Dim XmlCL As XmlElement = gDoc.DocumentElement("Installation").GetElementsByTagName("Robot")(0)
         Dim s As String = Left$(m, 1)
         Dim cLiN As clsNodeInfo = CType(rob.Tag, clsNodeInfo)
         ' A "|nn" code is accepted once after "l00-00" has set WaitForPipe; any other "|nn" is
