@@ -109,7 +109,7 @@ Partial Public Class frmMain
                ' for each different description
                For Each Key In DescDict(TextPart)(Otm).Keys
                   ColDescs &= Sep & Key
-                  IColDesc = Sep
+                  IColDesc = "<br />"
                   Sep1 = ""
                   ' for each robot where used
                   For Each IndexVisit In DescDict(TextPart)(Otm)(Key)

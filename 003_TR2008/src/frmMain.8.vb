@@ -348,14 +348,14 @@ Partial Public Class frmMain
         If Not gLocked Then
             'Copy Node
             If Menu.Items.Count > 0 Then Menu.Items.Add("-")
-            Item = Menu.Items.Add(gTR("Copy"), Nothing, AddressOf CopyNodeToClipBoard)
+            Item = Menu.Items.Add(gTR("Copy"), Nothing, Sub(s, ev) CopyNodeToClipBoard(tvwBox, ev))
             Item.ShortcutKeys = Keys.Control Or Keys.C
 
             'Paste Node
             If Not NodeInClipBoard Is Nothing Then
                 ' The caption uses at most the first 43 characters of the clipboard node's text.
                 Dim NameOfNodeInClipBoard As String = Strings.Left(NodeInClipBoard.Text, 43).Trim
-                Item = Menu.Items.Add(gTR("Insert") & " " & NameOfNodeInClipBoard, Nothing, AddressOf PasteNodeFromClipBoard)
+                Item = Menu.Items.Add(gTR("Insert") & " " & NameOfNodeInClipBoard, Nothing, Sub(s, ev) PasteNodeFromClipBoard(tvwBox, ev))
                 Item.ShortcutKeys = Keys.Control Or Keys.V
                 Item.Enabled = IsDropAllowed(NodeInClipBoard, n, 0, False, False)
             End If

@@ -295,7 +295,7 @@ Public Class DocumentJobsTests
     End Sub
 
     ''' <summary>
-    ''' Copy then paste before another instruction, cut then paste (a move), and a drag with Ctrl
+    ''' Copy and Insert from the right-click menu, cut then paste (a move), and a drag with Ctrl
     ''' held: DragOver shows the CopyBefore cursor and the drop copies the node before the target.
     ''' </summary>
     <Fact>
@@ -303,10 +303,8 @@ Public Class DocumentJobsTests
         Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
         Try
             OpenLine(f)
-            f.tvwBox.SelectedNode = Wash(f).Nodes(4)
-            CallPrivate(f, "CopyNodeToClipBoard", f.tvwBox, EventArgs.Empty)
-            f.tvwBox.SelectedNode = Wash(f).Nodes(7)
-            CallPrivate(f, "PasteNodeFromClipBoard", f.tvwBox, EventArgs.Empty)
+            ClickPopup(f, Wash(f).Nodes(4), "Copy")
+            ClickPopup(f, Wash(f).Nodes(7), "Insert Move X 01")
             Assert.Equal({"#01", "*01", "I01", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "P01", "J"},
                          Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
 

@@ -136,7 +136,9 @@ Public Class ToolJobsTests
             Assert.StartsWith("Cleaning line 7", f.txtBox.Text)
 
             f.mnuSummaryOfDescriptions.PerformClick()
-            Assert.Matches("<tr><td>F 05</td><td>Tank 3 free.*R01, R02</td></tr>", File.ReadAllText(Main & " Summary.html"))
+            s = File.ReadAllText(Main & " Summary.html")
+            Assert.Contains("<tr><td>F 05</td><td>Tank 3 free<br />R01, R02</td></tr>", s)
+            Assert.Contains("<tr><td>M 01</td><td>Waiting for basket<br />R01<br />Waiting for tank 3<br />R02<br />Lifting<br />L01</td></tr>", s)
 
             f.mnuListLiftOutSpeeds.PerformClick()
             For Each Robot As String In {"A", "B"}
