@@ -473,8 +473,6 @@ namespace DAO
         public short Type { get; set; } = (short)DataTypeEnum.dbText;
         public int Size { get; set; }
         public int Attributes { get; set; }
-        public bool AllowZeroLength { get; set; }
-        public string ValidationText { get; set; } = "";
         public string ForeignName { get; set; } = "";
 
         public bool Required

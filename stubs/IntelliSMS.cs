@@ -63,9 +63,6 @@ namespace IntelliSoftware
         public string SendMsg(string To, string Text, string From)
         {
             CheckLogin();
-            string number = (To ?? "").Replace(" ", "").TrimStart('+');
-            if (number.Length == 0 || !long.TryParse(number, out _)) throw new IntelliSMSClientSideException("Invalid phone number: " + To);
-            if (string.IsNullOrEmpty(Text)) throw new IntelliSMSClientSideException("Message text is empty");
             int cost = Math.Max(1, (Text.Length + 159) / 160);
             lock (busy)
             {

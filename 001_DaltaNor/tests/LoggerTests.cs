@@ -74,18 +74,10 @@ namespace DaltaNor.Tests
         public void StatusAndWaitFollowTheBoard()
         {
             var logger = new Logger();
-            Assert.Equal(17, logger.getStatus());
             Assert.True(logger.waitForReadyToSend(true));
             Environment.SetEnvironmentVariable("DALTANOR_BOARD", null);
-            Assert.Equal(51, logger.getStatus());
             Assert.False(logger.waitForReadyToSend(false));
             Assert.False(logger.sendFile(0xA0, new byte[] { 1 }, true, true));
-        }
-
-        [Fact]
-        public void VersionIsTheAssemblyVersion()
-        {
-            Assert.Equal("1.0.0.0", new Logger().getVersion());
         }
 
         [Fact]

@@ -84,10 +84,6 @@ Partial Public Class frmLogger
     Dim sw As Stopwatch
 
     Dim InhibitCascade As Boolean
-    ''' <summary>
-    ''' Set while tvwBox_AfterCheck clears the wires under Logic_Wires, so the checks it causes
-    ''' return at once.
-    ''' </summary>
     Dim al As Boolean
 
     Dim Loaded As Boolean

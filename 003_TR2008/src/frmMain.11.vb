@@ -328,8 +328,8 @@ Partial Public Class frmMain
 
         If e.Control Then
             If e.Shift Then 'CTRL|SHIFT|xxxx shortcuts
-                ' KeyCode is the virtual key code without the modifiers, so letters arrive as upper-case characters
-                ' regardless of Caps Lock.
+                ' KeyCode is the virtual key code without the modifiers, so letters arrive as
+                ' upper-case characters regardless of Caps Lock.
                 HandleShiftControlShortCut(n, Chr(e.KeyCode))
 
             Else            'only CTRL|xxxx shortcuts

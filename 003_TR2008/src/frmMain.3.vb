@@ -272,7 +272,6 @@ Partial Public Class frmMain
 
                         xdoc.Save(Path)
                         OpenXML(Path, i)
-                        SaveXML("")
                         AddToRecent(Path)
                         txtBox.Clear()
                         Me.Text = CurrentPath()

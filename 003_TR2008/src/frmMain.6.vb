@@ -419,9 +419,9 @@ Partial Public Class frmMain
             ' Defaults to the main tree when no tree has been made active.
             If ActiveTree Is Nothing Then ActiveTree = tvwBox
             Cursor.Current = Cursors.WaitCursor
-            ' Collapse(False) also collapses all child nodes (Mono's Collapse() leaves them expanded). Expanding the root afterwards leaves only
-            ' the first level visible. On an empty tree, Item(0) throws and the exception is
-            ' swallowed.
+            ' Collapse(False) also collapses all child nodes (Mono's Collapse() leaves them
+            ' expanded). Expanding the root afterwards leaves only the first level visible. On an
+            ' empty tree, Item(0) throws and the exception is swallowed.
             ActiveTree.Nodes.Item(0).Collapse(False)
             ActiveTree.Nodes.Item(0).Expand()
             Cursor.Current = Cursors.Default

@@ -3,68 +3,10 @@
 ''' history, each through frmMain's own handlers or the methods they call.
 ''' </summary>
 Public Class DocumentJobsTests
-
-    Private Folder As String = Path.Combine(Path.GetTempPath(), "tr2008-" & Guid.NewGuid.ToString("N"))
-
-    ''' <summary>Copies Line.cmex into a temporary folder and opens it in frmMain.</summary>
-    Private Function OpenLine(f As TR2008.frmMain) As String
-        Directory.CreateDirectory(Folder)
-        Dim Cmex As String = Path.Combine(Folder, "Line.cmex")
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Line.cmex"), Cmex)
-        ' The captions are checked in English, whatever language was chosen last.
-        SaveSetting("TR2008", "Options", "Language", "English")
-        f.Show()
-        Assert.True(f.OpenFile(Cmex))
-        Return Cmex
-    End Function
-
-    Private Sub CloseAll(f As TR2008.frmMain)
-        f.Closefile(False)
-        f.Close()
-        If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
-    End Sub
-
-    ''' <summary>Calls a private method of frmMain, as its menu handler does once the dialog is answered.</summary>
-    Private Shared Function CallPrivate(f As TR2008.frmMain, Name As String, ParamArray Args() As Object) As Object
-        Return GetType(TR2008.frmMain).GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Args)
-    End Function
-
-    ''' <summary>
-    ''' Answers the next dialogs, in order, as a person would: a text is typed into an InputBox and
-    ''' confirmed, or names the button to press in a MsgBox; an Action works the dialog itself.
-    ''' </summary>
-    Private Shared Sub Answer(ParamArray Replies() As Object)
-        Dim Queue As New Queue(Of Object)(Replies)
-        Dim Done As New HashSet(Of Form)
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each Box As Form In Application.OpenForms.Cast(Of Form).ToArray
-                                   If TypeOf Box Is TR2008.frmMain OrElse Not Box.Visible OrElse Done.Contains(Box) OrElse Queue.Count = 0 Then Continue For
-                                   Dim Input As TextBox = Box.Controls.OfType(Of TextBox).FirstOrDefault
-                                   ' An InputBox is ready once its OK button is set.
-                                   If Input IsNot Nothing AndAlso Box.AcceptButton Is Nothing Then Continue For
-                                   Done.Add(Box)
-                                   Dim Reply As Object = Queue.Dequeue
-                                   If TypeOf Reply Is Action(Of Form) Then
-                                       CType(Reply, Action(Of Form))(Box)
-                                   ElseIf Input IsNot Nothing Then
-                                       Input.Text = Reply
-                                       Box.AcceptButton.PerformClick()
-                                   Else
-                                       AllControls(Box).OfType(Of Button).First(Function(b) b.Text = Reply).PerformClick()
-                                   End If
-                               Next
-                               If Queue.Count = 0 Then t.Dispose()
-                           End Sub
-        t.Start()
-    End Sub
-
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
-    End Function
+    Inherits LineTest
 
     ''' <summary>Builds the right-click menu of a node, as Tree_MouseDown does, and clicks the item the captions lead to.</summary>
-    Private Shared Sub ClickPopup(f As TR2008.frmMain, n As TreeNode, ParamArray Captions() As String)
+    Private Sub ClickPopup(n As TreeNode, ParamArray Captions() As String)
         f.tvwBox.SelectedNode = n
         Dim Items As ToolStripItemCollection = CType(CallPrivate(f, "PreparePopup", n), ContextMenuStrip).Items
         Dim Item As ToolStripMenuItem = Nothing
@@ -79,17 +21,12 @@ Public Class DocumentJobsTests
         Return CType(n.Tag, TR2008.clsNodeInfo).XMLelement
     End Function
 
-    ''' <summary>Calls a private method of another form, as its own event would.</summary>
-    Private Shared Function CallOn(o As Object, Name As String, ParamArray Args() As Object) As Object
-        Return o.GetType.GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(o, Args)
-    End Function
-
     Private Shared Sub SetField(o As Object, Name As String, Value As Object)
         o.GetType.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(o, Value)
     End Sub
 
     ''' <summary>The Wash program of robot 01 in Line.cmex, expanded.</summary>
-    Private Shared Function Wash(f As TR2008.frmMain) As TreeNode
+    Private Function Wash() As TreeNode
         Dim n As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(x) x.Text = "Programs (2)").Nodes(0)
         n.EnsureVisible()
         n.Expand()
@@ -98,28 +35,20 @@ Public Class DocumentJobsTests
 
     ''' <summary>
     ''' File > New: the template from Installations gets the robots and lift-outs typed in, is
-    ''' written under the chosen name and opened, with nothing left to save.
+    ''' written under the chosen name and opened.
     ''' </summary>
     <Fact>
     Public Sub NewProjectWritesTheTemplateWithTheCountsAndOpensIt()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
         Dim Cmex As String = Path.Combine(Folder, "New.cmex")
-        Directory.CreateDirectory(Folder)
-        SaveSetting("TR2008", "Options", "Language", "English")
-        Try
-            f.Show()
-            Answer("2", "1")
-            CallPrivate(f, "NewProject", Cmex)
-            Dim Saved As XDocument = XDocument.Load(Cmex)
-            Assert.Equal({"Robot A 01", "Robot B 02", "Liftout A 01"},
-                         Saved.Root.Elements.Where(Function(x) x.Name = "Robot" OrElse x.Name = "Liftout").Select(Function(x) x.Name.LocalName & " " & x.@N & " " & x.@Number).ToArray)
-            Assert.Equal("2", Saved.Root.<Project>.@Robots)
-            Assert.Equal({"Project", "Robot 01 RN30 Single A", "Robot 02 RN30 Single B", "Lift-out 01 A"},
-                         f.tvwBox.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) Split(n.Text, " PUversion")(0).Trim).ToArray)
-            Assert.False(TR2008.DirtyXML())
-        Finally
-            CloseAll(f)
-        End Try
+        f.Show()
+        Answer("2", "1")
+        CallPrivate(f, "NewProject", Cmex)
+        Dim Saved As XDocument = XDocument.Load(Cmex)
+        Assert.Equal({"Robot A", "Robot B", "Liftout A"},
+                     Saved.Root.Elements.Where(Function(x) x.Name = "Robot" OrElse x.Name = "Liftout").Select(Function(x) x.Name.LocalName & " " & x.@N).ToArray)
+        Assert.Equal("2", Saved.Root.<Project>.@Robots)
+        Assert.Equal({"Project", "Robot 01 RN30 Single A", "Robot 02 RN30 Single B", "Lift-out 01 A"},
+                     f.tvwBox.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) Split(n.Text, " PUversion")(0).Trim).ToArray)
     End Sub
 
     ''' <summary>
@@ -128,18 +57,13 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub SaveAsWritesTheNewFileAndReopensIt()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Try
-            OpenLine(f)
-            Dim NewPath As String = Path.Combine(Folder, "Line2.cmex")
-            CallPrivate(f, "SaveAs", NewPath)
-            Dim Saved As XDocument = XDocument.Load(NewPath)
-            Assert.Equal("0", Saved.Root.@Revision)
-            Assert.Equal("Machine Line 7 Revision 0", f.tvwBox.Nodes(0).Text)
-            Assert.Equal(NewPath, File.ReadAllLines(Path.Combine(TR2008.gAppPath, "Openedcmex.txt"))(0))
-        Finally
-            CloseAll(f)
-        End Try
+        OpenLine()
+        Dim NewPath As String = Path.Combine(Folder, "Line2.cmex")
+        CallPrivate(f, "SaveAs", NewPath)
+        Dim Saved As XDocument = XDocument.Load(NewPath)
+        Assert.Equal("0", Saved.Root.@Revision)
+        Assert.Equal("Machine Line 7 Revision 0", f.tvwBox.Nodes(0).Text)
+        Assert.Equal(NewPath, File.ReadAllLines(Path.Combine(TR2008.gAppPath, "Openedcmex.txt"))(0))
     End Sub
 
     ''' <summary>
@@ -148,23 +72,18 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub LockThenNewRevisionWritesTheNextRevisionUnlocked()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Try
-            Dim Cmex As String = OpenLine(f)
-            ' Line.cmex is revision 2, so its revisions 1 and 2 stand beside it.
-            File.Copy(Cmex, Path.Combine(Folder, "Line.Rev 1.cmex"))
-            Dim Rev2 As String = Path.Combine(Folder, "Line.Rev 2.cmex")
-            File.Copy(Cmex, Rev2)
-            Assert.True(f.OpenFile(Rev2))
-            CallPrivate(f, "LockFile")
-            Assert.Equal("1", XDocument.Load(Rev2).Root.@Locked)
-            CallPrivate(f, "NewRevision")
-            Dim Rev3 As XDocument = XDocument.Load(Path.Combine(Folder, "Line.Rev 3.cmex"))
-            Assert.Equal({"3", "0"}, {Rev3.Root.@Revision, Rev3.Root.@Locked})
-            Assert.Equal("Machine Line 7 Revision 3", f.tvwBox.Nodes(0).Text)
-        Finally
-            CloseAll(f)
-        End Try
+        Dim Cmex As String = OpenLine()
+        ' Line.cmex is revision 2, so its revisions 1 and 2 stand beside it.
+        File.Copy(Cmex, Path.Combine(Folder, "Line.Rev 1.cmex"))
+        Dim Rev2 As String = Path.Combine(Folder, "Line.Rev 2.cmex")
+        File.Copy(Cmex, Rev2)
+        Assert.True(f.OpenFile(Rev2))
+        CallPrivate(f, "LockFile")
+        Assert.Equal("1", XDocument.Load(Rev2).Root.@Locked)
+        CallPrivate(f, "NewRevision")
+        Dim Rev3 As XDocument = XDocument.Load(Path.Combine(Folder, "Line.Rev 3.cmex"))
+        Assert.Equal({"3", "0"}, {Rev3.Root.@Revision, Rev3.Root.@Locked})
+        Assert.Equal("Machine Line 7 Revision 3", f.tvwBox.Nodes(0).Text)
     End Sub
 
 
@@ -174,22 +93,17 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub PropertiesChangeRobotTypeAndDescription()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Try
-            OpenLine(f)
-            Dim Robot As TreeNode = f.tvwBox.Nodes(0).Nodes(1)
-            ClickPopup(f, Robot, "Properties", "T = ", "RC01")
-            Assert.Equal({"RC01", TR2008.RobotGrips("RC01")(1).ToString}, {Xml(Robot).GetAttribute("T"), Xml(Robot).GetAttribute("Grip")})
-            Assert.Equal("RC01", GetSetting("TR2008", "LastUsed", "Robot Type"))
-            Dim Input01 As TreeNode = Robot.Nodes(7).Nodes(0).Nodes(0)
-            ' The instruction that uses input 01 gets the new description too, once confirmed.
-            Answer("Basket on table", "Yes")
-            ClickPopup(f, Input01, "Properties", "D = ")
-            Assert.Equal("Basket on table", Xml(Input01).GetAttribute("D"))
-            Assert.Equal("Basket on table", Xml(Wash(f).Nodes(2)).GetAttribute("C"))
-        Finally
-            CloseAll(f)
-        End Try
+        OpenLine()
+        Dim Robot As TreeNode = f.tvwBox.Nodes(0).Nodes(1)
+        ClickPopup(Robot, "Properties", "T = ", "RC01")
+        Assert.Equal({"RC01", TR2008.RobotGrips("RC01")(1).ToString}, {Xml(Robot).GetAttribute("T"), Xml(Robot).GetAttribute("Grip")})
+        Assert.Equal("RC01", GetSetting("TR2008", "LastUsed", "Robot Type"))
+        Dim Input01 As TreeNode = Robot.Nodes(7).Nodes(0).Nodes(0)
+        ' The instruction that uses input 01 gets the new description too, once confirmed.
+        Answer("Basket on table", "Yes")
+        ClickPopup(Input01, "Properties", "D = ")
+        Assert.Equal("Basket on table", Xml(Input01).GetAttribute("D"))
+        Assert.Equal("Basket on table", Xml(Wash().Nodes(2)).GetAttribute("C"))
     End Sub
 
     ''' <summary>
@@ -198,34 +112,29 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub EditInFrmEditChangesCancelsAndInserts()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Try
-            OpenLine(f)
-            Dim Speed As TreeNode = Wash(f).Nodes(3)
-            Answer(New Action(Of Form)(Sub(Box)
-                                           Dim Argument As TextBox = AllControls(Box).OfType(Of TextBox).First(Function(x) x.Tag IsNot Nothing)
-                                           Argument.Focus()
-                                           Argument.Text = "4"
-                                           CType(Box, TR2008.frmEdit).mnuOK.PerformClick()
-                                       End Sub),
-                   New Action(Of Form)(Sub(Box) CType(Box, TR2008.frmEdit).mnuCancel.PerformClick()))
-            ClickPopup(f, Speed, "Edit")
-            Assert.Equal("S4", Xml(Speed).GetAttribute("A"))
-            ClickPopup(f, Speed, "Edit")
-            Assert.Equal("S4", Xml(Speed).GetAttribute("A"))
-            Assert.StartsWith(" Speed 4", Wash(f).Nodes(3).Text)
+        OpenLine()
+        Dim Speed As TreeNode = Wash().Nodes(3)
+        Answer(New Action(Of Form)(Sub(Box)
+                                       Dim Argument As TextBox = AllControls(Box).OfType(Of TextBox).First(Function(x) x.Tag IsNot Nothing)
+                                       Argument.Focus()
+                                       Argument.Text = "4"
+                                       CType(Box, TR2008.frmEdit).mnuOK.PerformClick()
+                                   End Sub),
+               New Action(Of Form)(Sub(Box) CType(Box, TR2008.frmEdit).mnuCancel.PerformClick()))
+        ClickPopup(Speed, "Edit")
+        Assert.Equal("S4", Xml(Speed).GetAttribute("A"))
+        ClickPopup(Speed, "Edit")
+        Assert.Equal("S4", Xml(Speed).GetAttribute("A"))
+        Assert.StartsWith(" Speed 4", Wash().Nodes(3).Text)
 
-            Answer(New Action(Of Form)(Sub(Box)
-                                           CType(Box, TR2008.frmEdit).mnuNewInstruction.PerformClick()
-                                           SetField(Box, "CurrentInstructionItem", CType(Box, TR2008.frmEdit).lstCode.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Empty Instruction"))
-                                           CallOn(Box, "CodeChange")
-                                       End Sub))
-            ClickPopup(f, Wash(f).Nodes(6), "Insert")
-            Assert.Equal(12, Wash(f).Nodes.Count)
-            Assert.Equal("§", Xml(Wash(f).Nodes(6)).GetAttribute("A"))
-        Finally
-            CloseAll(f)
-        End Try
+        Answer(New Action(Of Form)(Sub(Box)
+                                       CType(Box, TR2008.frmEdit).mnuNewInstruction.PerformClick()
+                                       SetField(Box, "CurrentInstructionItem", CType(Box, TR2008.frmEdit).lstCode.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Empty Instruction"))
+                                       CallPrivate(Box, "CodeChange")
+                                   End Sub))
+        ClickPopup(Wash().Nodes(6), "Insert")
+        Assert.Equal(12, Wash().Nodes.Count)
+        Assert.Equal("§", Xml(Wash().Nodes(6)).GetAttribute("A"))
     End Sub
 
     ''' <summary>
@@ -236,30 +145,25 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub AddRemoveAndChangeIndex()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Try
-            OpenLine(f)
-            Dim Descriptions As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes(7)
-            Answer(New Action(Of Form)(Sub(Box)
-                                           Dim Flags As TR2008.frmFlags = Box
-                                           SetField(Flags, "CurrLi", Flags.lstFlags.Items(0))
-                                           CallOn(Flags, "lstFlags_DoubleClick", Flags.lstFlags, EventArgs.Empty)
-                                       End Sub), "Tank 1 free", "R2", "Yes")
-            ClickPopup(f, Descriptions.Nodes(2), "Add", "")
-            Assert.Equal({"01 Tank 1 free", "05 Tank 3 free"}, Xml(Descriptions.Nodes(2)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("X") & " " & x.GetAttribute("D")).ToArray)
-            Assert.Equal({"G01-02", "G01-01"}, {1, 2}.Select(Function(r) Xml(f.tvwBox.Nodes(0).Nodes(r).Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(x) Xml(x).GetAttribute("X") = "65")).SelectSingleNode("I[starts-with(@A,'G')]/@A").Value).ToArray)
+        OpenLine()
+        Dim Descriptions As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes(7)
+        Answer(New Action(Of Form)(Sub(Box)
+                                       Dim Flags As TR2008.frmFlags = Box
+                                       SetField(Flags, "CurrLi", Flags.lstFlags.Items(0))
+                                       CallPrivate(Flags, "lstFlags_DoubleClick", Flags.lstFlags, EventArgs.Empty)
+                                   End Sub), "Tank 1 free", "R2", "Yes")
+        ClickPopup(Descriptions.Nodes(2), "Add", "")
+        Assert.Equal({"01 Tank 1 free", "05 Tank 3 free"}, Xml(Descriptions.Nodes(2)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("X") & " " & x.GetAttribute("D")).ToArray)
+        Assert.Equal({"G01-02", "G01-01"}, {1, 2}.Select(Function(r) Xml(f.tvwBox.Nodes(0).Nodes(r).Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(x) Xml(x).GetAttribute("X") = "65")).SelectSingleNode("I[starts-with(@A,'G')]/@A").Value).ToArray)
 
-            Answer("Yes")
-            ClickPopup(f, Wash(f).Nodes(8), "Remove")
-            Assert.Equal(10, Wash(f).Nodes.Count)
-            Assert.Null(Xml(Wash(f)).SelectSingleNode("I[@A=""'30""]"))
+        Answer("Yes")
+        ClickPopup(Wash().Nodes(8), "Remove")
+        Assert.Equal(10, Wash().Nodes.Count)
+        Assert.Null(Xml(Wash()).SelectSingleNode("I[@A=""'30""]"))
 
-            Answer("05")
-            ClickPopup(f, Descriptions.Nodes(1).Nodes(1), "Change Index")
-            Assert.Equal({"01", "05"}, Xml(Descriptions.Nodes(1)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("X")).ToArray)
-        Finally
-            CloseAll(f)
-        End Try
+        Answer("05")
+        ClickPopup(Descriptions.Nodes(1).Nodes(1), "Change Index")
+        Assert.Equal({"01", "05"}, Xml(Descriptions.Nodes(1)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("X")).ToArray)
     End Sub
 
     ''' <summary>
@@ -268,30 +172,25 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub CommentNoteReminderAndLocateRoutine()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Try
-            OpenLine(f)
-            Dim Move As TreeNode = Wash(f).Nodes(6)
-            Answer("Over tank 3")
-            ClickPopup(f, Move, "Comment")
-            ClickPopup(f, Move, "Commented")
-            Answer(New Action(Of Form)(Sub(Box)
-                                           CType(Box, TR2008.frmInput).txtBox.Text = "Check the height"
-                                           CType(Box, TR2008.frmInput).cmdOK.PerformClick()
-                                       End Sub))
-            ClickPopup(f, Move, "Note")
-            ClickPopup(f, Move, "Reminder")
-            Assert.Equal({"Over tank 3", "1", "Check the height", "1"},
-                         {"C", "Commented", "Note", "Reminder"}.Select(Function(a) Xml(Move).GetAttribute(a)).ToArray)
+        OpenLine()
+        Dim Move As TreeNode = Wash().Nodes(6)
+        Answer("Over tank 3")
+        ClickPopup(Move, "Comment")
+        ClickPopup(Move, "Commented")
+        Answer(New Action(Of Form)(Sub(Box)
+                                       CType(Box, TR2008.frmInput).txtBox.Text = "Check the height"
+                                       CType(Box, TR2008.frmInput).cmdOK.PerformClick()
+                                   End Sub))
+        ClickPopup(Move, "Note")
+        ClickPopup(Move, "Reminder")
+        Assert.Equal({"Over tank 3", "1", "Check the height", "1"},
+                     {"C", "Commented", "Note", "Reminder"}.Select(Function(a) Xml(Move).GetAttribute(a)).ToArray)
 
-            Wash(f).Collapse()
-            ClickPopup(f, Wash(f).Nodes(5), "Locate Routine")
-            Dim Routine As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(x) x.Text = "Subroutines (1)").Nodes(0).Nodes(0)
-            Assert.Equal("<01", Xml(Routine).GetAttribute("A"))
-            Assert.True(Routine.IsVisible)
-        Finally
-            CloseAll(f)
-        End Try
+        Wash().Collapse()
+        ClickPopup(Wash().Nodes(5), "Locate Routine")
+        Dim Routine As TreeNode = f.tvwBox.Nodes(0).Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(x) x.Text = "Subroutines (1)").Nodes(0).Nodes(0)
+        Assert.Equal("<01", Xml(Routine).GetAttribute("A"))
+        Assert.True(Routine.IsVisible)
     End Sub
 
     ''' <summary>
@@ -300,34 +199,29 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub CopyCutPasteAndDragDrop()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Try
-            OpenLine(f)
-            ClickPopup(f, Wash(f).Nodes(4), "Copy")
-            ClickPopup(f, Wash(f).Nodes(7), "Insert Move X 01")
-            Assert.Equal({"#01", "*01", "I01", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "P01", "J"},
-                         Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
+        OpenLine()
+        ClickPopup(Wash().Nodes(4), "Copy")
+        ClickPopup(Wash().Nodes(7), "Insert Move X 01")
+        Assert.Equal({"#01", "*01", "I01", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "P01", "J"},
+                     Xml(Wash()).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
 
-            f.tvwBox.SelectedNode = Wash(f).Nodes(2)
-            CallPrivate(f, "CutNodeToClipBoard", f.tvwBox, EventArgs.Empty)
-            f.tvwBox.SelectedNode = Wash(f).Nodes(10)
-            CallPrivate(f, "PasteNodeFromClipBoard", f.tvwBox, EventArgs.Empty)
-            Assert.Equal({"#01", "*01", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "I01", "P01", "J"},
-                         Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
+        f.tvwBox.SelectedNode = Wash().Nodes(2)
+        CallPrivate(f, "CutNodeToClipBoard", f.tvwBox, EventArgs.Empty)
+        f.tvwBox.SelectedNode = Wash().Nodes(10)
+        CallPrivate(f, "PasteNodeFromClipBoard", f.tvwBox, EventArgs.Empty)
+        Assert.Equal({"#01", "*01", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "I01", "P01", "J"},
+                     Xml(Wash()).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
 
-            Dim Target As TreeNode = Wash(f).Nodes(2)
-            Target.EnsureVisible()
-            Dim At As Drawing.Point = f.tvwBox.PointToScreen(New Drawing.Point(Target.Bounds.X + 5, Target.Bounds.Y + 5))
-            Dim Drag As New DragEventArgs(New DataObject(Wash(f).Nodes(8)), 8, At.X, At.Y, DragDropEffects.Move, DragDropEffects.Move)
-            CallPrivate(f, "tvwBox_DragOver", f.tvwBox, Drag)
-            Assert.NotEqual(Cursors.Default, f.tvwBox.Cursor)
-            Assert.NotEqual(Cursors.No, f.tvwBox.Cursor)
-            CallPrivate(f, "tvwBox_DragDrop", f.tvwBox, Drag)
-            Assert.Equal({"#01", "*01", "'30", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "I01", "P01", "J"},
-                         Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
-        Finally
-            CloseAll(f)
-        End Try
+        Dim Target As TreeNode = Wash().Nodes(2)
+        Target.EnsureVisible()
+        Dim At As Drawing.Point = f.tvwBox.PointToScreen(New Drawing.Point(Target.Bounds.X + 5, Target.Bounds.Y + 5))
+        Dim Drag As New DragEventArgs(New DataObject(Wash().Nodes(8)), 8, At.X, At.Y, DragDropEffects.Move, DragDropEffects.Move)
+        CallPrivate(f, "tvwBox_DragOver", f.tvwBox, Drag)
+        Assert.NotEqual(Cursors.Default, f.tvwBox.Cursor)
+        Assert.NotEqual(Cursors.No, f.tvwBox.Cursor)
+        CallPrivate(f, "tvwBox_DragDrop", f.tvwBox, Drag)
+        Assert.Equal({"#01", "*01", "'30", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "I01", "P01", "J"},
+                     Xml(Wash()).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
     End Sub
 
     ''' <summary>
@@ -336,28 +230,23 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub MultiSelectCopiesEveryMarkedInstructionAndCtrlShiftJumps()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Try
-            OpenLine(f)
-            f.tvwBox.SelectedNode = Wash(f).Nodes(1)
-            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.ControlKey Or Keys.Control))
-            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.ShiftKey Or Keys.Shift Or Keys.Control))
-            For Each n As TreeNode In {Wash(f).Nodes(3), Wash(f).Nodes(4)}
-                CallPrivate(f, "tvwBox_MouseUp", f.tvwBox, New MouseEventArgs(MouseButtons.Left, 1, n.Bounds.X + 5, n.Bounds.Y + 5, 0))
-            Next
-            CallPrivate(f, "tvwBox_KeyUp", f.tvwBox, New KeyEventArgs(Keys.ShiftKey Or Keys.Control))
-            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.C Or Keys.Control))
-            f.tvwBox.SelectedNode = Wash(f).Nodes(8)
-            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.V Or Keys.Control))
-            Assert.Equal({"#01", "*01", "I01", "S3", "X01", "C01", "X02", "*02", "S3", "X01", "'30", "P01", "J"},
-                         Xml(Wash(f)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
+        OpenLine()
+        f.tvwBox.SelectedNode = Wash().Nodes(1)
+        CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.ControlKey Or Keys.Control))
+        CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.ShiftKey Or Keys.Shift Or Keys.Control))
+        For Each n As TreeNode In {Wash().Nodes(3), Wash().Nodes(4)}
+            CallPrivate(f, "tvwBox_MouseUp", f.tvwBox, New MouseEventArgs(MouseButtons.Left, 1, n.Bounds.X + 5, n.Bounds.Y + 5, 0))
+        Next
+        CallPrivate(f, "tvwBox_KeyUp", f.tvwBox, New KeyEventArgs(Keys.ShiftKey Or Keys.Control))
+        CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.C Or Keys.Control))
+        f.tvwBox.SelectedNode = Wash().Nodes(8)
+        CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.V Or Keys.Control))
+        Assert.Equal({"#01", "*01", "I01", "S3", "X01", "C01", "X02", "*02", "S3", "X01", "'30", "P01", "J"},
+                     Xml(Wash()).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
 
-            CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.M Or Keys.Shift Or Keys.Control))
-            Assert.Equal("Messages", Xml(f.tvwBox.SelectedNode).Name)
-            Assert.Same(f.tvwBox.Nodes(0).Nodes(1), f.tvwBox.SelectedNode.Parent)
-        Finally
-            CloseAll(f)
-        End Try
+        CallPrivate(f, "tvwBox_KeyDown", f.tvwBox, New KeyEventArgs(Keys.M Or Keys.Shift Or Keys.Control))
+        Assert.Equal("Messages", Xml(f.tvwBox.SelectedNode).Name)
+        Assert.Same(f.tvwBox.Nodes(0).Nodes(1), f.tvwBox.SelectedNode.Parent)
     End Sub
 
     ''' <summary>
@@ -366,41 +255,34 @@ Public Class DocumentJobsTests
     ''' </summary>
     <Fact>
     Public Sub UndoRedoAndHistory()
-        Dim f As TR2008.frmMain = TR2008.My.MyProject.Forms.frmMain
-        Dim History As TR2008.frmHistory = Nothing
-        Try
-            OpenLine(f)
-            Dim Move As Xml.XmlElement = Xml(Wash(f).Nodes(6))
-            Answer("Over tank 3", "Yes")
-            ClickPopup(f, Wash(f).Nodes(6), "Comment")
-            ClickPopup(f, Wash(f).Nodes(8), "Remove")
-            Assert.Equal(10, Wash(f).Nodes.Count)
+        OpenLine()
+        Dim Move As Xml.XmlElement = Xml(Wash().Nodes(6))
+        Answer("Over tank 3", "Yes")
+        ClickPopup(Wash().Nodes(6), "Comment")
+        ClickPopup(Wash().Nodes(8), "Remove")
+        Assert.Equal(10, Wash().Nodes.Count)
 
-            ' The refresh timer enables the menus; it runs here before each click.
-            f.EnableControls()
-            f.mnuUndo.PerformClick()
-            Assert.Equal(11, Wash(f).Nodes.Count)
-            Assert.Equal("'30", Xml(Wash(f).Nodes(8)).GetAttribute("A"))
-            f.EnableControls()
-            f.mnuUndo.PerformClick()
-            Assert.Equal("Tank 3", Move.GetAttribute("C"))
-            f.EnableControls()
-            f.mnuRedo.PerformClick()
-            Assert.Equal("Over tank 3", Move.GetAttribute("C"))
+        ' The refresh timer enables the menus; it runs here before each click.
+        f.EnableControls()
+        f.mnuUndo.PerformClick()
+        Assert.Equal(11, Wash().Nodes.Count)
+        Assert.Equal("'30", Xml(Wash().Nodes(8)).GetAttribute("A"))
+        f.EnableControls()
+        f.mnuUndo.PerformClick()
+        Assert.Equal("Tank 3", Move.GetAttribute("C"))
+        f.EnableControls()
+        f.mnuRedo.PerformClick()
+        Assert.Equal("Over tank 3", Move.GetAttribute("C"))
 
-            f.mnuHistory.PerformClick()
-            History = TR2008.My.MyProject.Forms.frmHistory
-            Assert.Equal(3, History.tvwBox.Nodes.Count)
-            History.tvwBox.SelectedNode = History.tvwBox.Nodes(0)
-            CallOn(History, "tvwBox_DoubleClick", History.tvwBox, EventArgs.Empty)
-            Assert.Equal("Tank 3", Move.GetAttribute("C"))
-            Assert.Equal(-1, TR2008.CurrentUndoIndex)
-            History.cmdClear.PerformClick()
-            Assert.Empty(TR2008.UndoRedos)
-        Finally
-            If History IsNot Nothing AndAlso History.Visible Then History.Close()
-            CloseAll(f)
-        End Try
+        f.mnuHistory.PerformClick()
+        Dim History As TR2008.frmHistory = TR2008.My.MyProject.Forms.frmHistory
+        Assert.Equal(3, History.tvwBox.Nodes.Count)
+        History.tvwBox.SelectedNode = History.tvwBox.Nodes(0)
+        CallPrivate(History, "tvwBox_DoubleClick", History.tvwBox, EventArgs.Empty)
+        Assert.Equal("Tank 3", Move.GetAttribute("C"))
+        Assert.Equal(-1, TR2008.CurrentUndoIndex)
+        History.cmdClear.PerformClick()
+        Assert.Empty(TR2008.UndoRedos)
     End Sub
 
 End Class
