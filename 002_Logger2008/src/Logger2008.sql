@@ -27,6 +27,6 @@ CREATE TABLE Settings (Setting TEXT NOT NULL, [Group] TEXT NOT NULL, Tip MEMO, V
 CREATE TABLE AlarmCheckmarks (ID LONG PRIMARY KEY NOT NULL);
 -- Id must stay the first column (frmOperators maps grid columns to the fields after it).
 CREATE TABLE Operators (Id INTEGER PRIMARY KEY AUTOINCREMENT, [Login Name] TEXT, Password TEXT,
-  PasswordChanged DATETIME, [Pass Valid days] LONG, [First Name] TEXT, [Last Name] TEXT);
+  PasswordChanged DATETIME, [Pass Valid days] LONG DEFAULT 0, [First Name] TEXT, [Last Name] TEXT);
 -- A new operator logs in with the password "password" and must then choose a new one (frmLogin).
 INSERT INTO Operators ([Login Name], Password, [Pass Valid days]) VALUES ('Supervisor', 'password', 0);

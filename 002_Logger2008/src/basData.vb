@@ -40,8 +40,8 @@ Module basData
     Public Sub SaveBackupDatabase()
         Dim SwapPath As String = ""
         If Not fso.FileExists(SwapPath) Then
-            If LogSettings.<Backup>.<Database>.@Value = "1" Then
-                SwapPath = LogSettings...<Database>.@Path
+            If LogSettings...<Backup>.<Database>.@Value = "1" Then
+                SwapPath = LogSettings...<Database>.<Path>.@Value
                 If Directory.Exists(SwapPath) Then
                     Dim s As String = saveBackup(SwapPath)
                     If s.Length = 0 Then Exit Sub
@@ -398,6 +398,8 @@ Module basData
         End If
 
         rSettings = db.OpenRecordset("Settings", RecordsetTypeEnum.dbOpenDynaset)
+        ' A new recordset is checked anew, e.g. that of the empty database StartNewDatabase opens.
+        SettingsChecked = False
         ' An empty Settings table is flagged for population just like a new one.
         If rSettings.RecordCount = 0 Then PopulateSettingsRecordset = True
     End Sub

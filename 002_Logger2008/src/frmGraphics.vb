@@ -28,16 +28,11 @@ Public Class frmGraphics
     End Sub
 
     ''' <summary>
-    ''' Instruments asked again for a value (frmLogger.checkInstruments marks them with
+    ''' Instruments of the tree asked again for a value (frmLogger.checkInstruments marks them with
     ''' Single.MaxValue) that have not answered since.
     ''' </summary>
     Friend Function InstrumentsNotResponding() As List(Of clsNodeInfo)
-        Dim l As New List(Of clsNodeInfo)
-        For Each n As TreeNode In gInstruments
-            Dim ni As clsNodeInfo = CType(n.Tag, clsNodeInfo)
-            If ni.CurrentValue = Single.MaxValue Then l.Add(ni)
-        Next
-        Return l
+        Return GetNodeInfosOfXmlName("Instrument", Nothing, False, "").FindAll(Function(ni) ni.CurrentValue = Single.MaxValue)
     End Function
 
     Private Sub tmrRefresh_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrRefresh.Tick
@@ -77,9 +72,9 @@ Public Class frmGraphics
         Next
         If i > 0 Then y += H \ 2 + 2 * Gap
         Dim silent As List(Of clsNodeInfo) = InstrumentsNotResponding()
-        For Each n As TreeNode In gInstruments
-            Dim ni As clsNodeInfo = CType(n.Tag, clsNodeInfo)
-            Dim t As String = n.Text
+        ' The tree's instruments, as a Synchronize with FSA file leaves them.
+        For Each ni As clsNodeInfo In GetNodeInfosOfXmlName("Instrument", Nothing, False, "")
+            Dim t As String = NodesByXml(ni.XmlElement).Text
             If silent.Contains(ni) Then t &= " (" & gTR("not responding") & ")"
             g.DrawString(t, Me.Font, If(silent.Contains(ni), Brushes.Red, Brushes.Black), Gap, y)
             y += Me.Font.Height + 2

@@ -68,12 +68,12 @@ Partial Public Class frmLogger
     Private Sub mnuToolbar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuToolbar.Click
         ToolStripMain.Visible = mnuToolbar.Checked
         ' CInt(True) is -1 in VB, so Abs stores "1" for checked and "0" otherwise.
-        SaveSetting("Northwind Logger 2008", "Options", "Toolbar-frmLogger", Math.Abs(CInt(mnuToolbar.Checked)).ToString)
+        SaveSetting("Dralalia Logger 2008", "Options", "Toolbar-frmLogger", Math.Abs(CInt(mnuToolbar.Checked)).ToString)
     End Sub
     Sub cmdToggleText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuToggleText.Click
         ToggleText()
         ' Stored without Abs, so a checked state is saved as "-1".
-        SaveSetting("Northwind Logger 2008", "Options", "Show Text", CInt(mnuToggleText.Checked).ToString)
+        SaveSetting("Dralalia Logger 2008", "Options", "Show Text", CInt(mnuToggleText.Checked).ToString)
     End Sub
     Private Sub ToggleText()
         For Each o In ToolStripMain.Items

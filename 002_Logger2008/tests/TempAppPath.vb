@@ -30,10 +30,78 @@ Public Class TempAppPath
 
     Private Logger As frmLogger
 
+    ''' <summary>
+    ''' Answers the next modal dialogs (message boxes, input boxes, file dialogs, the program's own
+    ''' forms), in order, as a person would: a reply that names a visible button of the dialog
+    ''' presses it, an Action(Of Form) works the dialog itself, and any other text is typed into
+    ''' its text box and confirmed with its default button. A dialog that comes when no reply is
+    ''' left is closed and counted in Unanswered. The supervisor password (none is set here) is
+    ''' given whenever it is asked, as EnsureSupervisor asks it only once a minute.
+    ''' </summary>
+    Public Sub Answer(ParamArray Replies() As Object)
+        For Each Reply As Object In Replies
+            Queue.Enqueue(Reply)
+        Next
+        Answerer.Start()
+    End Sub
+
+    Public Unanswered As Integer
+    Private ReadOnly Queue As New Queue(Of Object)
+    Private ReadOnly Answered As New HashSet(Of Form)
+    Private WithEvents Answerer As New Timer With {.Interval = 100}
+
+    Private Sub Answerer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Answerer.Tick
+        Answered.RemoveWhere(Function(f) Not f.Visible)
+        For Each Box As Form In Application.OpenForms.Cast(Of Form).ToArray
+            If Not Box.Modal OrElse Not Box.Visible OrElse Answered.Contains(Box) Then Continue For
+            Dim All As List(Of Control) = AllControls(Box).Where(Function(c) c.Visible).ToList
+            Dim Input As Control = All.FirstOrDefault(Function(c) TypeOf c Is TextBox OrElse TypeOf c Is ComboBox)
+            ' An InputBox is ready once its OK button is set.
+            If Input IsNot Nothing AndAlso Box.AcceptButton Is Nothing Then Continue For
+            Answered.Add(Box)
+            If TypeOf Box Is frmPassword Then
+                CType(Box, frmPassword).cmdOK.PerformClick()
+                Continue For
+            End If
+            If Queue.Count = 0 Then
+                Unanswered += 1
+                Box.Close()
+                Continue For
+            End If
+            Dim Reply As Object = Queue.Dequeue
+            Dim Pressed As Button = All.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = TryCast(Reply, String))
+            If TypeOf Reply Is Action(Of Form) Then
+                ' A dialog still open once its Action is done takes the next reply.
+                Box.BeginInvoke(New MethodInvoker(Sub()
+                                                      Try
+                                                          CType(Reply, Action(Of Form))(Box)
+                                                      Finally
+                                                          Answered.Remove(Box)
+                                                      End Try
+                                                  End Sub))
+            ElseIf Pressed IsNot Nothing Then
+                Pressed.PerformClick()
+            Else
+                Input.Text = Reply
+                Box.AcceptButton.PerformClick()
+            End If
+        Next
+    End Sub
+
+    Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
+    ''' <summary>Runs a private handler or method of a form, as its event or caller does.</summary>
+    Public Shared Function Run(ByVal f As Object, ByVal Name As String, ParamArray Args() As Object) As Object
+        Return f.GetType.GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, Args)
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        Answerer.Dispose()
         If Logger IsNot Nothing Then
             Logger.CloseFile(True)
-            Logger.Close()
+            Logger.Dispose()
         End If
         gAppPath = ""
         IO.Directory.Delete(Folder, True)

@@ -1,0 +1,148 @@
+''' <summary>
+''' The five faults of the tools, operators and settings, each run on the example installation
+''' through frmLogger's own menu handlers, with the dialogs answered as a person would.
+''' </summary>
+<Collection("gAppPath")>
+Public Class ToolFaultsTests
+
+    ''' <summary>
+    ''' Start New Database: one archive in Databases, and the new working database has its Settings
+    ''' rows (so the size check reads the limit and starts no other) and the operators carried over.
+    ''' </summary>
+    <Fact>
+    Public Sub StartNewDatabaseArchivesOnceAndCarriesTheOperatorsOver()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            Dim r As DAO.Recordset = gDB.OpenRecordset("Operators", DAO.RecordsetTypeEnum.dbOpenDynaset)
+            r.AddNew()
+            r.Fields("[Login name]").Value = "Anna"
+            r.Fields("Password").Value = "password"
+            r.Update()
+            app.Answer("Yes", "OK")
+            frm.mnuStartNewDB.PerformClick()
+            Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(app.Folder, "Databases")))
+            Assert.Equal(0, app.Unanswered)
+            r = gDB.OpenRecordset("SELECT * FROM Settings WHERE Setting = 'Max Database Size MB'", DAO.RecordsetTypeEnum.dbOpenDynaset)
+            Assert.Equal(1000, CInt(r.Fields("Value").Value))
+            r = gDB.OpenRecordset("SELECT * FROM Operators WHERE [Login Name] = 'Anna'", DAO.RecordsetTypeEnum.dbOpenDynaset)
+            Assert.False(r.EOF)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Two operators added in Operators log in with "password", choose their own and are logged in.
+    ''' </summary>
+    <Fact>
+    Public Sub NewOperatorsLogInAndChooseTheirPassword()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            app.Answer(New Action(Of Form)(Sub(f)
+                           Dim o As frmOperators = CType(f, frmOperators)
+                           For Each Name As String In {"Anna", "Bert"}
+                               o.cmdAdd.PerformClick()
+                               Dim Row As Integer = o.dtaBox.Rows.Count - 1
+                               o.dtaBox(0, Row).Value = Name
+                               TempAppPath.Run(o, "dtaBox_CellEndEdit", o.dtaBox, New DataGridViewCellEventArgs(0, Row))
+                           Next
+                           o.cmdClose.PerformClick()
+                       End Sub))
+            frm.mnuOperators.PerformClick()
+            For Each Name As String In {"Anna", "Bert"}
+                app.Answer(New Action(Of Form)(Sub(f)
+                               Dim l As frmLogin = CType(f, frmLogin)
+                               l.UsernameTextBox.Text = Name
+                               l.txtPassword.Text = "password"
+                               l.OK.PerformClick()
+                               l.txtNew.Text = Name & "-2026"
+                               l.txtConfirm.Text = Name & "-2026"
+                               l.OK.PerformClick()
+                           End Sub))
+                frm.mnuLoginOperator.PerformClick()
+                Assert.Equal(Name, gOperator)
+                Assert.StartsWith(Name, frm.lblOperator.Text)
+                Dim r As DAO.Recordset = gDB.OpenRecordset("SELECT * FROM Operators WHERE [Login Name] = '" & Name & "'", DAO.RecordsetTypeEnum.dbOpenDynaset)
+                Assert.NotEqual("password", r.Fields("Password").Value.ToString)
+            Next
+            Assert.Equal(0, app.Unanswered)
+        End Using
+    End Sub
+
+    ''' <summary>View › Toolbar and Show Text switched off are read back off at the next start.</summary>
+    <Fact>
+    Public Sub ToolbarAndShowTextAreKeptForTheNextStart()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            frm.mnuToolbar.PerformClick()
+            frm.mnuToggleText.PerformClick()
+            Try
+                Using Restarted As New frmLogger
+                    TempAppPath.Run(Restarted, "ShowHideControls")
+                    Assert.False(Restarted.mnuToolbar.Checked)
+                    Assert.False(Restarted.mnuToggleText.Checked)
+                End Using
+            Finally
+                frm.mnuToolbar.PerformClick()
+                frm.mnuToggleText.PerformClick()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Log Settings with Backup › Database set to 1 and a Path: closing the program copies the
+    ''' working database into that folder.
+    ''' </summary>
+    <Fact>
+    Public Sub LogSettingsBackupFolderGetsACopyOfTheDatabaseAtClose()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            basLogSettings.Initialize()
+            Dim Backup As String = IO.Path.Combine(app.Folder, "Backup")
+            IO.Directory.CreateDirectory(Backup)
+            app.Answer(New Action(Of Form)(Sub(f)
+                           Dim ls As frmLogSettings = CType(f, frmLogSettings)
+                           Dim Nodes As TreeNode() = ls.tvwSettings.Nodes.Cast(Of TreeNode).SelectMany(AddressOf Flatten).ToArray
+                           For Each Name As String In {"Database", "Path"}
+                               Dim n As TreeNode = Nodes.First(Function(x) CType(x.Tag, System.Xml.Linq.XElement).Name.LocalName = Name)
+                               TempAppPath.Run(ls, "tvwSettings_NodeMouseDoubleClick", ls.tvwSettings, New TreeNodeMouseClickEventArgs(n, MouseButtons.Left, 2, 0, 0))
+                           Next
+                           ls.cmdClose.PerformClick()
+                       End Sub), "1", Backup)
+            frm.mnuLogSettings.PerformClick()
+            TempAppPath.Run(frm, "frmMain_FormClosing", frm, New FormClosingEventArgs(CloseReason.UserClosing, False))
+            Assert.Single(IO.Directory.GetFiles(Backup, "Example_*.mdb"))
+            Assert.Equal(0, app.Unanswered)
+        End Using
+    End Sub
+
+    Private Shared Function Flatten(ByVal n As TreeNode) As IEnumerable(Of TreeNode)
+        Return {n}.Concat(n.Nodes.Cast(Of TreeNode).SelectMany(AddressOf Flatten))
+    End Function
+
+    ''' <summary>
+    ''' Synchronize with FSA file on an export that changes instrument 1, drops instrument 2 and
+    ''' alarm 3 and brings instrument 5 and alarm 6: the tree and the .cmgx follow, and the graphics
+    ''' draw the tree's instruments.
+    ''' </summary>
+    <Fact>
+    Public Sub SynchronizeWithFsaFileAndTheGraphicsDrawTheTree()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            Dim Fsa As String = IO.Path.Combine(app.Folder, "Example.fsa")
+            IO.File.WriteAllText(Fsa, "<Root>" &
+                "<AlarmsQuery><lb>1</lb><description_a>Temperature tank 1</description_a><_cod>1</_cod><POSITION>1</POSITION><format>##0.0</format><UM>°F</UM><target>1</target></AlarmsQuery>" &
+                "<AlarmsQuery><lb>5</lb><description_a>pH tank 1</description_a><_cod>1</_cod><POSITION>1</POSITION><format>#0.00</format><UM>pH</UM><target>1</target></AlarmsQuery>" &
+                "<AlarmsQuery><lb>6</lb><description_a>Level high tank 1</description_a><_cod>15</_cod><POSITION>1</POSITION><target>1</target></AlarmsQuery>" &
+                "</Root>")
+            app.Answer(Fsa, "B", "No")
+            frm.mnuSynchronizeWithFSAFile.PerformClick()
+            Assert.Equal(0, app.Unanswered)
+            Assert.Equal({1US, 5US}, GetNodeInfosOfXmlName("Instrument").Select(Function(ni) ni.DralaliaBusId).OrderBy(Function(u) u).ToArray)
+            Assert.Equal({6US}, GetNodeInfosOfXmlName("Digital_Alarm").Select(Function(ni) ni.DralaliaBusId).ToArray)
+            Assert.Equal("°F", GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 1).Unit)
+            Assert.Contains("DralaliaBusId=""5""", IO.File.ReadAllText(IO.Path.Combine(app.Folder, "Example.cmgx")))
+            Using b As New System.Drawing.Bitmap(400, 400)
+                gGraphics.pnlLine.DrawToBitmap(b, New System.Drawing.Rectangle(0, 0, 400, 400))
+            End Using
+        End Using
+    End Sub
+End Class
