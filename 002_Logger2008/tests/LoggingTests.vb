@@ -27,7 +27,7 @@ Public Class LoggingTests
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
             app.AttachBoard(Cells)
-            app.Run("TryStartLogger")
+            app.Run(frm, "TryStartLogger")
             Assert.True(basLogger.TransMissionOngoing)
             Assert.Contains("C0 09 E0 03 02 1B 50", app.Sent)
             Assert.Contains("A0 09 E0 03 02 1B 50", app.Sent)
@@ -57,17 +57,17 @@ Public Class LoggingTests
     <Fact>
     Public Sub StopDrainsSavesAndClosesAndTheNextStartRestoresTheBaskets()
         Using app As New TempAppPath
-            app.OpenExample()
+            Dim frm As frmLogger = app.OpenExample()
             app.AttachBoard(Cells)
-            app.Run("TryStartLogger")
+            app.Run(frm, "TryStartLogger")
             Dim Desktop As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
             Assert.True(IO.File.Exists(IO.Path.Combine(Desktop, "Logging.doNotRemove")))
             app.Feed("A0 1B 53 02 ""LBL002"" 00 01", Robot("[CA]", 2), Robot("[TA]", 3), Robot("[PB]", 4))
             ' Read but not treated when Stop is chosen: the take from tank 1 is drained first.
             app.Poll(Robot("[TB]", 5))
             Dim Before As Integer = app.Sent.Length
-            app.Answer("Stop Logger", DialogResult.Yes)
-            app.Run("Stop_Logger", Nothing, EventArgs.Empty)
+            app.Answer("Yes")
+            app.Run(frm, "Stop_Logger", Nothing, EventArgs.Empty)
             Assert.False(basLogger.TransMissionOngoing)
             Assert.Contains("A0 09 E0 03 02 1B 70", app.Sent.Substring(Before))
             Assert.False(IO.File.Exists(IO.Path.Combine(Desktop, "Logging.doNotRemove")))
@@ -76,8 +76,8 @@ Public Class LoggingTests
             Assert.Equal({"8", "LBL002"}, {Saved.@AtNode, Saved.@BarcodeLabel})
 
             app.AttachBoard(Cells)
-            app.Answer("Restore previous session?", DialogResult.Yes)
-            app.Run("TryStartLogger")
+            app.Answer("Yes")
+            app.Run(frm, "TryStartLogger")
             Assert.Equal({"Robot 1", "LBL002"}, {gBaskets.Single.AtNode.Text, gBaskets.Single.BarcodeLabel})
         End Using
     End Sub
@@ -88,16 +88,16 @@ Public Class LoggingTests
             Dim frm As frmLogger = app.OpenExample()
             IO.File.WriteAllText(IO.Path.Combine(app.Folder, "DralaliaMode.txt"), "")
             app.AttachBoard(Cells)
-            app.Run("TryStartLogger")
+            app.Run(frm, "TryStartLogger")
             Dim Before As Integer = app.Sent.Length
-            app.Run("mnuPausePolling_Click", Nothing, EventArgs.Empty)
+            app.Run(frm, "mnuPausePolling_Click", Nothing, EventArgs.Empty)
             Assert.Contains("A0 09 E0 03 02 1B 70", app.Sent.Substring(Before))
             app.AttachBoard(Robot("*01", 1))
             Threading.Thread.Sleep(300)
             Assert.NotEmpty(IO.File.ReadAllText(IO.Path.Combine(app.Folder, "replies.txt")))
             Before = app.Sent.Length
-            app.Answer(frm.mnuPausePolling.Text, DialogResult.OK)
-            app.Run("mnuResumePolling_Click", Nothing, EventArgs.Empty)
+            app.Answer("OK")
+            app.Run(frm, "mnuResumePolling_Click", Nothing, EventArgs.Empty)
             Assert.Contains("A0 09 E0 03 02 1B 50", app.Sent.Substring(Before))
             app.Feed()
             Assert.Equal("Robot 1 (Basket loaded)", RobotAndLiftoutNodesByAddress(160).Text)
@@ -112,9 +112,9 @@ Public Class LoggingTests
     <Fact>
     Public Sub BasketsAnalyzerPrintsAndListsTheVisitsOfALoggedBasket()
         Using app As New TempAppPath
-            app.OpenExample()
+            Dim frm As frmLogger = app.OpenExample()
             app.AttachBoard(Cells)
-            app.Run("TryStartLogger")
+            app.Run(frm, "TryStartLogger")
             app.Feed(Robot("[CA]", 1), Robot("[TA]", 2), Robot("[PB]", 3), Robot("[TB]", 4), Robot("[PC]", 5),
                      Robot("[TC]", 6), Robot("[PD]", 7), Robot("[UD]", 8))
             Dim Analyzer As frmBaskets = Logger2008.My.MyProject.Forms.frmBaskets
