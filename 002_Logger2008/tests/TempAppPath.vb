@@ -14,7 +14,7 @@ Public Class TempAppPath
 
     ''' <summary>
     ''' Copies the template database and the example installation (Example.cmgx and its .cmex) from
-    ''' the build output into the folder, and opens it in the frmLogger that the program builds,
+    ''' the build output into the folder, fills the enumerations as the start does, and opens it in the frmLogger that the program builds,
     ''' through its own OpenFile, as the start does. Dispose closes it.
     ''' </summary>
     Public Function OpenExample() As frmLogger
@@ -23,17 +23,92 @@ Public Class TempAppPath
         For Each f As String In {"Example.cmgx", "Example.cmex"}
             IO.File.Copy(IO.Path.Combine(Bin, "Installations", f), IO.Path.Combine(Folder, f))
         Next
+        basEnums.Initialize()
         Logger = Logger2008.My.MyProject.Forms.frmLogger
+        ' As Load does, the recent files are listed after the fixed items of the File menu.
+        GetType(frmLogger).GetField("FirstRecentIndex", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Logger, Logger.mnuFile.DropDownItems.Count)
         Assert.True(Logger.OpenFile(IO.Path.Combine(Folder, "Example.cmgx")))
         Return Logger
     End Function
 
     Private Logger As frmLogger
 
+    ''' <summary>
+    ''' Runs Job and answers each modal form it shows, once it is up, as the user would: frmPassword
+    ''' with the supervisor password of a new registry (none), frmMsgBox with Yes or OK, any other
+    ''' with Reply (again while it stays open), or closes it when no Reply is given. Returns the
+    ''' texts of the message boxes, one a line.
+    ''' </summary>
+    Public Shared Function Answer(ByVal Job As Action, Optional ByVal Reply As Action(Of Form) = Nothing) As String
+        Dim Said As String = "", Up As Form = Nothing
+        Using Clock As New Timer With {.Interval = 50}
+            AddHandler Clock.Tick,
+                Sub()
+                    Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
+                    ' A form is answered on the tick after the one that first saw it, once it has loaded.
+                    If f IsNot Up Then Up = f : Exit Sub
+                    Up = Nothing
+                    If TypeOf f Is frmPassword Then
+                        CType(f, frmPassword).cmdOK.PerformClick()
+                    ElseIf TypeOf f Is frmMsgBox Then
+                        Dim m As frmMsgBox = CType(f, frmMsgBox)
+                        Said &= m.txtBox.Text & vbLf
+                        If m.YesButton.Visible Then m.YesButton.PerformClick() Else m.OKButton.PerformClick()
+                    ElseIf Reply IsNot Nothing Then
+                        Reply(f)
+                    Else
+                        f.Close()
+                    End If
+                End Sub
+            Clock.Start()
+            Job()
+        End Using
+        Return Said
+    End Function
+
+    ''' <summary>Every control on c, nested ones included.</summary>
+    Public Shared Function Controls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controls(x)))
+    End Function
+
+    ''' <summary>Types Text into the first text field of f (an input box, a file box) and presses Button.</summary>
+    Public Shared Sub Type(ByVal f As Form, ByVal Text As String, ByVal Button As String)
+        Controls(f).First(Function(c) TypeOf c Is TextBox OrElse (TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown)).Text = Text
+        Controls(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = Button).PerformClick()
+    End Sub
+
+    ''' <summary>The first node, at any depth, whose text is Text.</summary>
+    Public Shared Function Node(ByVal Nodes As TreeNodeCollection, ByVal Text As String) As TreeNode
+        For Each n As TreeNode In Nodes
+            If n.Text = Text Then Return n
+            Dim c As TreeNode = Node(n.Nodes, Text)
+            If c IsNot Nothing Then Return c
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Calls a private method of o, a handler or a step of a Load, as the program does.</summary>
+    Public Shared Sub Run(ByVal o As Object, ByVal Name As String, ParamArray Args() As Object)
+        o.GetType.GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(o, Args)
+    End Sub
+
+    ''' <summary>The first field of each row that Sql returns from the open database, comma-separated.</summary>
+    Public Shared Function Query(ByVal Sql As String) As String
+        Dim rs As DAO.Recordset = basData.gDB.OpenRecordset(Sql)
+        Dim l As New List(Of String)
+        Do Until rs.EOF
+            l.Add(CStr(rs.Fields(0).Value))
+            rs.MoveNext()
+        Loop
+        rs.Close()
+        Return String.Join(",", l)
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Logger IsNot Nothing Then
             Logger.CloseFile(True)
-            Logger.Close()
+            ' Disposed, not closed: its FormClosed ends the program. The next test gets a new one.
+            Logger2008.My.MyProject.Forms.frmLogger = Nothing
         End If
         gAppPath = ""
         IO.Directory.Delete(Folder, True)

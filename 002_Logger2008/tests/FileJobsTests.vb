@@ -1,0 +1,95 @@
+''' <summary>
+''' The jobs of the File, Languages and Logger menus, clicked on the frmLogger that holds the
+''' example installation, their dialogs answered as the user would.
+''' </summary>
+<Collection("gAppPath")>
+Public Class FileJobsTests
+    <Fact>
+    Public Sub CloseOpenAndRecentClearAndReloadTheTreeAndListTheFile()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            Dim Cmgx As String = IO.Path.Combine(app.Folder, "Example.cmgx")
+            TempAppPath.Answer(AddressOf frm.mnuClose.PerformClick)
+            Assert.Equal(0, frm.tvwBox.Nodes.Count)
+            TempAppPath.Answer(AddressOf frm.mnuOpen.PerformClick, Sub(f) TempAppPath.Type(f, Cmgx, "Open"))
+            Assert.NotNull(TempAppPath.Node(frm.tvwBox.Nodes, "Tank 1"))
+            Assert.Equal({Cmgx}, IO.File.ReadAllLines(IO.Path.Combine(app.Folder, "Openedcmgx.txt")))
+            TempAppPath.Answer(AddressOf frm.mnuClose.PerformClick)
+            Assert.Equal(0, frm.tvwBox.Nodes.Count)
+            Dim Recent As ToolStripItem = frm.mnuFile.DropDownItems(frm.mnuFile.DropDownItems.Count - 1)
+            Assert.Equal("1. " & Cmgx, Recent.Text)
+            TempAppPath.Answer(AddressOf Recent.PerformClick)
+            Assert.NotNull(TempAppPath.Node(frm.tvwBox.Nodes, "Tank 1"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheSupervisorLogsInWithPasswordAndMustChooseANewOne()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            TempAppPath.Answer(AddressOf frm.mnuLoginOperator.PerformClick,
+                Sub(f)
+                    Dim l As frmLogin = CType(f, frmLogin)
+                    If l.txtNew.Visible Then
+                        l.txtNew.Text = "abcd1234" : l.txtConfirm.Text = "abcd1234"
+                    Else
+                        l.UsernameTextBox.Text = "Supervisor" : l.txtPassword.Text = "password"
+                    End If
+                    l.OK.PerformClick()
+                End Sub)
+            Logger2008.My.MyProject.Forms.frmLogin = Nothing
+            Assert.StartsWith("Supervisor (", frm.lblOperator.Text)
+            Dim Hash As String = Convert.ToBase64String(Security.Cryptography.SHA256.Create.ComputeHash(Text.Encoding.UTF8.GetBytes("abcd1234JalvoNor")))
+            Assert.Equal(Hash, TempAppPath.Query("SELECT Password FROM Operators WHERE [Login Name] = 'Supervisor'"))
+            Assert.Equal("Supervisor", TempAppPath.Query("SELECT OperatorOpening FROM Session"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SupervisorPasswordKeepsTheNewPasswordHexCodedInTheRegistry()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            Dim Title As String = Logger2008.My.MyProject.Application.Info.Title
+            TempAppPath.Answer(AddressOf frm.SupervisorPasswordMenu.PerformClick,
+                Sub(f)
+                    Dim p As frmNewPassword = CType(f, frmNewPassword)
+                    p.txtNewPassword.Text = "boss1" : p.txtConfirmPassword.Text = "boss1"
+                    p.cmdOK.PerformClick()
+                End Sub)
+            Assert.Equal("626F737331", GetSetting(Title, "Information", "Supervisor"))
+            SaveSetting(Title, "Information", "Supervisor", "")
+            CheckPassword()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALanguageOfTheMenuTranslatesAndIsKept()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            Dim Translations As String = "Dralalia Software Translations.mdb"
+            IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Translations), IO.Path.Combine(app.Folder, Translations))
+            basTranslator.Initialize()
+            TempAppPath.Run(frm, "PrepareLanguages")
+            Dim French As ToolStripMenuItem = frm.mnuLanguages.DropDownItems.Cast(Of ToolStripMenuItem).Single(Function(m) m.Text = "Français")
+            French.PerformClick()
+            ' The open windows are translated; this one is never shown here, so its phrase is asked.
+            Assert.Equal("Fichier", gTR("File"))
+            Assert.True(French.Checked)
+            Assert.Equal("Français", GetSetting("Dralalia Logger 2008", "Options", "Language"))
+            frm.ChangeLanguage("English")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckUsbReportsTheBoardWhenAttachedAndWhenNot()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            Environment.SetEnvironmentVariable("DALTANOR_BOARD", app.Folder)
+            Assert.Contains("Found DaltaNor device", TempAppPath.Answer(AddressOf frm.mnuCheckUsb.PerformClick))
+            Assert.Equal("ON", frm.cmdUSBstatus.ToolTipText)
+            Environment.SetEnvironmentVariable("DALTANOR_BOARD", Nothing)
+            Assert.Contains("Could not find DaltaNor device!", TempAppPath.Answer(AddressOf frm.mnuCheckUsb.PerformClick))
+            Assert.Equal("OFF", frm.cmdUSBstatus.ToolTipText)
+        End Using
+    End Sub
+End Class
