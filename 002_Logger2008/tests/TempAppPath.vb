@@ -40,25 +40,36 @@ Public Class TempAppPath
     ''' texts of the message boxes, one a line.
     ''' </summary>
     Public Shared Function Answer(ByVal Job As Action, Optional ByVal Reply As Action(Of Form) = Nothing) As String
-        Dim Said As String = "", Up As Form = Nothing
+        Dim Said As String = "", Up As Form = Nothing, Shown As New List(Of Form), Pending As New List(Of Form)
         Using Clock As New Timer With {.Interval = 50}
             AddHandler Clock.Tick,
                 Sub()
-                    Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
-                    ' A form is answered on the tick after the one that first saw it, once it has loaded.
+                    ' The dialog on top is the one shown last of those still up.
+                    Shown.RemoveAll(Function(x) Not x.Visible)
+                    Shown.AddRange(Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Visible AndAlso Not Shown.Contains(x)).ToList)
+                    Dim f As Form = Shown.LastOrDefault
+                    ' A form is answered on the tick after the one that first saw it, once it has loaded,
+                    ' and after that tick ends: Mono runs no tick while one runs, and an answer may show
+                    ' another dialog.
                     If f IsNot Up Then Up = f : Exit Sub
                     Up = Nothing
-                    If TypeOf f Is frmPassword Then
-                        CType(f, frmPassword).cmdOK.PerformClick()
-                    ElseIf TypeOf f Is frmMsgBox Then
-                        Dim m As frmMsgBox = CType(f, frmMsgBox)
-                        Said &= m.txtBox.Text & vbLf
-                        If m.YesButton.Visible Then m.YesButton.PerformClick() Else m.OKButton.PerformClick()
-                    ElseIf Reply IsNot Nothing Then
-                        Reply(f)
-                    Else
-                        f.Close()
-                    End If
+                    If Pending.Contains(f) Then Exit Sub
+                    Pending.Add(f)
+                    f.BeginInvoke(New MethodInvoker(
+                        Sub()
+                            Pending.Remove(f)
+                            If TypeOf f Is frmPassword Then
+                                CType(f, frmPassword).cmdOK.PerformClick()
+                            ElseIf TypeOf f Is frmMsgBox Then
+                                Dim m As frmMsgBox = CType(f, frmMsgBox)
+                                Said &= m.txtBox.Text & vbLf
+                                If m.YesButton.Visible Then m.YesButton.PerformClick() Else m.OKButton.PerformClick()
+                            ElseIf Reply IsNot Nothing Then
+                                Reply(f)
+                            Else
+                                f.Close()
+                            End If
+                        End Sub))
                 End Sub
             Clock.Start()
             Job()
@@ -103,6 +114,17 @@ Public Class TempAppPath
         rs.Close()
         Return String.Join(",", l)
     End Function
+
+    ''' <summary>Adds a row to a table of the open database, its fields and values given in pairs.</summary>
+    Public Shared Sub AddRow(ByVal Table As String, ParamArray FieldsAndValues() As Object)
+        Dim rs As DAO.Recordset = basData.gDB.OpenRecordset(Table, DAO.RecordsetTypeEnum.dbOpenDynaset)
+        rs.AddNew()
+        For i As Integer = 0 To FieldsAndValues.Length - 1 Step 2
+            rs.Fields(FieldsAndValues(i)).Value = FieldsAndValues(i + 1)
+        Next
+        rs.Update()
+        rs.Close()
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Logger IsNot Nothing Then
