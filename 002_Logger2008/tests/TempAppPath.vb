@@ -132,6 +132,8 @@ Public Class TempAppPath
             ' Disposed, not closed: its FormClosed ends the program. The next test gets a new one.
             Logger2008.My.MyProject.Forms.frmLogger = Nothing
         End If
+        ' As the program does at its close, so the events of this test stay in its folder.
+        SaveLog(True)
         gAppPath = ""
         IO.Directory.Delete(Folder, True)
     End Sub
