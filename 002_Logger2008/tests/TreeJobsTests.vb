@@ -28,7 +28,7 @@ Public Class TreeJobsTests
     End Sub
 
     <Fact>
-    Public Sub ViewExpandsAndCollapsesTheTreeAndHidesTheToolbarTexts()
+    Public Sub ViewExpandsAndCollapsesTheTreeAndHidesTheToolbarAndItsTexts()
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
             frm.mnuExpand.PerformClick()
@@ -42,6 +42,11 @@ Public Class TreeJobsTests
             Assert.DoesNotContain(Texts, Function(l) l.Available)
             frm.mnuToggleText.PerformClick()
             Assert.All(Texts, Sub(l) Assert.True(l.Available))
+            ' The window is never shown here, so the toolbar is seen to change, not to be hidden.
+            Dim Changed As Integer = 0
+            AddHandler frm.ToolStripMain.VisibleChanged, Sub() Changed += 1
+            frm.mnuToolbar.PerformClick()
+            Assert.Equal(1, Changed)
         End Using
     End Sub
 
