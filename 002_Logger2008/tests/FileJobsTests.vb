@@ -37,6 +37,7 @@ Public Class FileJobsTests
                     End If
                     l.OK.PerformClick()
                 End Sub)
+            ' The login form keeps a recordset of this database; the next test gets a new one.
             Logger2008.My.MyProject.Forms.frmLogin = Nothing
             Assert.StartsWith("Supervisor (", frm.lblOperator.Text)
             Dim Hash As String = Convert.ToBase64String(Security.Cryptography.SHA256.Create.ComputeHash(Text.Encoding.UTF8.GetBytes("abcd1234JalvoNor")))
