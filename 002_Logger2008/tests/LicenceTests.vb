@@ -33,22 +33,10 @@ Public Class LicenceTests
             frm.EnableControls()
             LicenceApplication()
             Dim Before() As String = IO.Directory.GetFiles(app.Folder)
-            Dim Shown As New List(Of Form)
-            Dim t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each Box As Form In Application.OpenForms.Cast(Of Form).ToArray
-                                       If Box Is frm OrElse Not Box.Visible OrElse Box.AcceptButton Is Nothing OrElse Shown.Contains(Box) Then Continue For
-                                       Shown.Add(Box)
-                                       Dim Input As TextBox = Box.Controls.OfType(Of TextBox).FirstOrDefault
-                                       If Input IsNot Nothing Then Input.Text = GetLicenceKey()
-                                       Box.AcceptButton.PerformClick()
-                                   Next
-                               End Sub
-            t.Start()
+            app.Answer(GetLicenceKey(), "OK")
             frm.mnuLicence.PerformClick()
-            t.Dispose()
-            Assert.Equal(2, Shown.Count)
-            Assert.IsType(Of frmMsgBox)(Shown(1))
+            Assert.Equal(0, app.Unanswered)
+            Assert.Single(app.Said)
             Assert.Equal(Before, IO.Directory.GetFiles(app.Folder))
         End Using
     End Sub
