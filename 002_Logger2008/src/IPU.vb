@@ -788,7 +788,7 @@ Partial Class IPU
     Private Sub PopulateRobotSpeedData()
         Dim xy As XElement
         Try
-            Dim RobotType As String = xElement.Attribute("T").Value.ToString
+            Dim RobotType As String = GetAttribute(xElement, "T")
             For Each xy In speedData.Descendants("Robot")
                 Dim xType As XElement = xy.Element("Type")
                 If xType.Value = RobotType Then

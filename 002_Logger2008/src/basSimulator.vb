@@ -65,6 +65,8 @@ Friend Module basSimulator
             If Not ReadCoordinatesFromCmgx() Then Exit Function
         Next
         If gExec = False Then IPUs.Values.ElementAtOrDefault(0).Inputs(1) = True
+        ' The logger starts a fresh session for the simulated line as Start Logger does.
+        basLogger.Initialize()
         SimForm = New frmSimulation
         SimForm.Show(frmLogger)
         SimulationOnGoing = True
@@ -213,8 +215,7 @@ Friend Module basSimulator
             If lc Mod 1000000.0 = 0 Then
                 Dim elapsed = RunSW.Elapsed()
                 Dim dif As Double = elapsed.TotalMilliseconds - previousMegaCycleElapsed
-                Dim perfCAvailableMem As New System.Diagnostics.PerformanceCounter("Memory", "Available Bytes")
-                Dim AvailableMem As Int64 = Convert.ToInt64(perfCAvailableMem.NextValue)
+                Dim AvailableMem As Int64 = Convert.ToInt64(My.Computer.Info.AvailablePhysicalMemory)
                 SimulationLog.AppendLine("One megaloop = " & Math.Round(dif * 0.001, 2).ToString("0.00") & " seconds BasketsProduced.count=" & BasketsLoaded.Count & " Available Memory = " & Math.Round(AvailableMem / 1000000, 1) & " MB")
                 ' Below 100,000,000 available bytes (about 100 MB), the report is written and the
                 ' run is stopped.

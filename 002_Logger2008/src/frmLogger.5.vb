@@ -55,7 +55,7 @@ Partial Public Class frmLogger
         ' Drains every packet waiting at this tick. Count restarts at 1 on each tick and numbers
         ' the packets within it.
         Do
-            p = usb.GetOnePackage()
+            p = If(SimulationOnGoing, simPoller, usb)?.GetOnePackage()
             If p Is Nothing Then
                 Exit Sub
             End If
