@@ -891,7 +891,7 @@ Partial Class IPU
             Else
                 c = -t1.Remains
                 WaitExits += 1
-                If c < 3 Then
+                If c > 3 Then
                     SimulationLog.AppendLine(vbTab & ni.Node.Text & " Wait exit was " & Math.Round(Math.Abs(c)) & " seconds too late! (interval=" & t1.Interval & ") at seconds=" & Math.Round(AccFactor * RunSW.Elapsed.TotalSeconds))
 
                     WaitExits3Seconds += 1
@@ -933,7 +933,7 @@ Partial Class IPU
                 Flags(index) = Not Flags(index)
                 TimedFlags.Remove(index)
                 UpdateConfigFlag(index)
-                If c < 3 Then
+                If c > 3 Then
                     SimulationLog.AppendLine(vbTab & ni.Node.Text & " Timed flag was changed " & Math.Round(Math.Abs(c)) & " seconds too late! (interval=" & flagTimer.Interval & ") at seconds=" & Math.Round(AccFactor * RunSW.Elapsed.TotalSeconds))
                 End If
             End If

@@ -299,7 +299,7 @@ Friend Module basSimulator
         Dim totalDelay As Double
         Dim ipu As IPU
         For Each ipu In IPUs.Values
-            Dim ipuStr As String = ipu.xElement.Attribute("N").Value & " " & ipu.xElement.Attribute("T").Value
+            Dim ipuStr As String = ipu.xElement.Attribute("N").Value & " " & GetAttribute(ipu.xElement, "T")
             Dim ltd As Integer = 0
             Dim nexceptions As Integer = 0
             Dim omd As New Dictionary(Of String, List(Of Moves))
@@ -393,11 +393,14 @@ Friend Module basSimulator
         BasketsLoaded = New List(Of Basket)
         Dim fName = gAppPath & "\SimulationReport.txt"
         ' The report file is overwritten as ASCII, and then opened with the program associated
-        ' with .txt.
+        ' with .txt, where there is one (Mono has none: the file stays beside the program).
         Dim ts = fso.OpenTextFile(fName, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
         ts.Write(sb.ToString & vbCrLf & vbCrLf & SimulationLog.ToString)
         ts.Close()
-        Process.Start(fName)
+        Try
+            Process.Start(fName)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Friend Sub SendMessageToLooger(ByVal BusID As Integer, ByVal Sender As Byte, ByVal bb() As Byte)
