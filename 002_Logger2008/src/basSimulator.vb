@@ -101,6 +101,8 @@ Friend Module basSimulator
     Public Sub ResetVariables()
         Instruments = GetNodeInfosOfXmlName("Instrument", Nothing, False, "")
         mRunning = False
+        ' The run thread finishes its pass before the poller and the units it uses are dropped.
+        If RunningThread IsNot Nothing Then RunningThread.Join()
         CurrentVersion = Nothing
         docCmex = Nothing
         docFsp = Nothing

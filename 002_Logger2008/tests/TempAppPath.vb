@@ -13,14 +13,14 @@ Public Class TempAppPath
     End Sub
 
     ''' <summary>
-    ''' Copies the template database and the example installation (Example.cmgx and its .cmex) from
-    ''' the build output into the folder, and opens it in the frmLogger that the program builds,
-    ''' through its own OpenFile, as the start does. Dispose closes it.
+    ''' Copies the template database and the example installation (Example.cmgx, its .cmex, .fsp
+    ''' and .fsa) from the build output into the folder, and opens it in the frmLogger that the
+    ''' program builds, through its own OpenFile, as the start does. Dispose closes it.
     ''' </summary>
     Public Function OpenExample() As frmLogger
         Dim Bin As String = AppDomain.CurrentDomain.BaseDirectory
         IO.File.Copy(IO.Path.Combine(Bin, "Logger2008.mdb"), IO.Path.Combine(Folder, "Logger2008.mdb"))
-        For Each f As String In {"Example.cmgx", "Example.cmex"}
+        For Each f As String In {"Example.cmgx", "Example.cmex", "Example.fsp", "Example.fsa"}
             IO.File.Copy(IO.Path.Combine(Bin, "Installations", f), IO.Path.Combine(Folder, f))
         Next
         Logger = Logger2008.My.MyProject.Forms.frmLogger
@@ -30,10 +30,46 @@ Public Class TempAppPath
 
     Private Logger As frmLogger
 
+    ''' <summary>Copies files that ship beside the program from the build output into the folder.</summary>
+    Public Sub CopyFromBin(ParamArray Names() As String)
+        For Each f As String In Names
+            IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), IO.Path.Combine(Folder, f))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Lets the forms' timers and messages run, as the program's message loop does, until Condition
+    ''' holds or Seconds have passed; returns Condition.
+    ''' </summary>
+    Public Shared Function PumpUntil(Condition As Func(Of Boolean), Optional Seconds As Double = 30) As Boolean
+        Dim Watch As Stopwatch = Stopwatch.StartNew
+        Do Until Condition() OrElse Watch.Elapsed.TotalSeconds > Seconds
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop
+        Return Condition()
+    End Function
+
+    ''' <summary>
+    ''' Works the first form of type T once it shows, from a timer: the way a test answers a dialog
+    ''' that the code under test opens with ShowDialog.
+    ''' </summary>
+    Public Shared Sub WhenShown(Of T As Form)(Act As Action(Of T))
+        Dim Tick As New Timer With {.Interval = 50}
+        AddHandler Tick.Tick, Sub()
+                                  Dim f As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
+                                  If f Is Nothing Then Exit Sub
+                                  Tick.Dispose()
+                                  Act(f)
+                              End Sub
+        Tick.Start()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Logger IsNot Nothing Then
             Logger.CloseFile(True)
-            Logger.Close()
+            ' Dispose, not Close: once a form it owns has shown, closing frmLogger ends the process.
+            Logger.Dispose()
         End If
         gAppPath = ""
         IO.Directory.Delete(Folder, True)

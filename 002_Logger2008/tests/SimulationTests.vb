@@ -1,0 +1,112 @@
+''' <summary>
+''' The simulation, run through frmLogger's own handlers on the example installation: the robot and
+''' lift-out programs of Example.cmex, the robot's Coordinates in Example.cmgx, PUversions2008.cmsx
+''' and Robot Data.xml beside the program. Simulated packets reach the logger through tmrSimulate,
+''' which runs while the tests pump messages.
+''' </summary>
+<Collection("gAppPath")>
+Public Class SimulationTests
+
+    ''' <summary>Opens the example, starts the simulation from its menu, runs Test and stops it.</summary>
+    Private Shared Sub Simulate(Test As Action(Of TempAppPath))
+        Using app As New TempAppPath
+            app.CopyFromBin("PUversions2008.cmsx", "Robot Data.xml")
+            Dim frm As frmLogger = app.OpenExample()
+            frm.StartSimulationMenu_Click()
+            Try
+                Assert.True(SimulationOnGoing)
+                Test(app)
+            Finally
+                If SimulationOnGoing Then frm.StartSimulationMenu_Click()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartAllRunsTheProgramsSoBasketsGoThroughThePositionsIntoTheDatabase()
+        Simulate(Sub(app)
+                     SimForm.StartAllButton.PerformClick()
+                     Dim Tank2 As clsNodeInfo = NodeInfosByPosID("C")
+                     Assert.True(TempAppPath.PumpUntil(Function() Tank2.Baskets.Count > 0))
+                     Dim b As Basket = Tank2.Baskets(0)
+                     Assert.True(TempAppPath.PumpUntil(Function() b.Exited > b.Entered))
+                     Assert.DoesNotContain(b, gBaskets)
+                     Dim rs = basData.gDB.OpenRecordset("SELECT * FROM Baskets WHERE Simulation <> 0 AND Exited > Entered AND Number = " & b.Number)
+                     Assert.False(rs.EOF)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StepRunsOneInstructionStartRunsTheUnitAndStopHoldsIt()
+        Simulate(Sub(app)
+                     Dim Robot As IPU = IPUs.Values.First(Function(u) u.Robot)
+                     Dim Header = Robot.xCurrentInstruction
+                     SimForm.StepButton.PerformClick()
+                     Assert.True(TempAppPath.PumpUntil(Function() Robot.xCurrentInstruction IsNot Header))
+                     TempAppPath.PumpUntil(Function() False, 0.2)
+                     Assert.Equal("J", Robot.xCurrentInstruction.Attribute("A").Value)
+                     SimForm.StartButton.PerformClick()
+                     Assert.True(TempAppPath.PumpUntil(Function() BasketsLoaded.Count > 0))
+                     SimForm.StopButton.PerformClick()
+                     TempAppPath.PumpUntil(Function() False, 0.1)
+                     Assert.True(TempAppPath.PumpUntil(Function() Robot.MoveTimer Is Nothing))
+                     Dim Held = Robot.xCurrentInstruction
+                     TempAppPath.PumpUntil(Function() False, 0.2)
+                     Assert.Same(Held, Robot.xCurrentInstruction)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SimulatedInstrumentsShowValuesWithinTheirLimitsInTheTree()
+        Simulate(Sub(app)
+                     Dim Node As TreeNode = NodesByBusId(1)
+                     Assert.True(TempAppPath.PumpUntil(Function() Node.Text.StartsWith("Temperature tank 1 = ")))
+                     Assert.InRange(CType(Node.Tag, clsNodeInfo).CurrentValue, 45.0, 55.0)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StopSimulationWritesTheReportAndClosesTheSession()
+        Simulate(Sub(app)
+                     SimForm.StartAllButton.PerformClick()
+                     Assert.True(TempAppPath.PumpUntil(Function() BasketsLoaded.Count > 1))
+                     SimForm.StopSimButton.PerformClick()
+                     Assert.False(SimulationOnGoing)
+                     Dim Report As String = IO.File.ReadAllText(IO.Path.Combine(app.Folder, "SimulationReport.txt"))
+                     Assert.Contains("A RN30", Report)
+                     Assert.Matches("Baskets loaded=[1-9]", Report)
+                     Assert.False(basData.gDB.OpenRecordset("SELECT * FROM Session WHERE [End] > Start").EOF)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DimensionsListsTheExampleCoordinatesAndOkWritesThemBack()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            Dim Shown As New List(Of String)
+            TempAppPath.WhenShown(Of frmDimensions)(Sub(f)
+                                                        For Each r As DataGridViewRow In f.grdCoordinates.Rows
+                                                            If Not r.IsNewRow Then Shown.Add(r.Cells(1).Value & "=" & r.Cells(4).Value)
+                                                        Next
+                                                        f.grdCoordinates.Rows(3).Cells(4).Value = 3500
+                                                        f.cmdOK.PerformClick()
+                                                    End Sub)
+            frm.DimensionsMenu.PerformClick()
+            Assert.Equal({"X01=0", "X02=1000", "X03=2000", "X04=3000", "Y01=1200", "Y02=0"}, Shown)
+            Assert.Equal(3500, Coordinates.Values.Single()("X04").Location)
+            Assert.Contains("Name=""X04"" Type=""1"" PositionIndex=""4"" Location=""3500""", IO.File.ReadAllText(IO.Path.Combine(app.Folder, "Example.cmgx")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CoordinatesReadsTheRobotCoordinatesOfTheCmex()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            TempAppPath.WhenShown(Of frmMsgBox)(Sub(f) f.NoButton.PerformClick())
+            TempAppPath.WhenShown(Of frmCoordinates)(Sub(f) f.ButtonClose.PerformClick())
+            frm.CoordinatesMenu.PerformClick()
+            Dim Read = Coordinates.Values.Single().Values.Select(Function(c) c.Name & " " & CInt(c.Type) & " " & c.Description)
+            Assert.Equal({"X01 1 Loading", "X02 1 Tank 1", "X03 1 Tank 2", "X04 1 Unloading", "Y01 15 Up", "Y02 28 Down"}, Read)
+        End Using
+    End Sub
+End Class
