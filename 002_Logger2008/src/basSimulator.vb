@@ -65,6 +65,8 @@ Friend Module basSimulator
             If Not ReadCoordinatesFromCmgx() Then Exit Function
         Next
         If gExec = False Then IPUs.Values.ElementAtOrDefault(0).Inputs(1) = True
+        ' The logger starts a fresh session for the simulated line as Start Logger does.
+        basLogger.Initialize()
         SimForm = New frmSimulation
         SimForm.Show(frmLogger)
         SimulationOnGoing = True
@@ -99,6 +101,8 @@ Friend Module basSimulator
     Public Sub ResetVariables()
         Instruments = GetNodeInfosOfXmlName("Instrument", Nothing, False, "")
         mRunning = False
+        ' The run thread finishes its pass before the poller and the units it uses are dropped.
+        If RunningThread IsNot Nothing Then RunningThread.Join()
         CurrentVersion = Nothing
         docCmex = Nothing
         docFsp = Nothing
@@ -213,8 +217,7 @@ Friend Module basSimulator
             If lc Mod 1000000.0 = 0 Then
                 Dim elapsed = RunSW.Elapsed()
                 Dim dif As Double = elapsed.TotalMilliseconds - previousMegaCycleElapsed
-                Dim perfCAvailableMem As New System.Diagnostics.PerformanceCounter("Memory", "Available Bytes")
-                Dim AvailableMem As Int64 = Convert.ToInt64(perfCAvailableMem.NextValue)
+                Dim AvailableMem As Int64 = Convert.ToInt64(My.Computer.Info.AvailablePhysicalMemory)
                 SimulationLog.AppendLine("One megaloop = " & Math.Round(dif * 0.001, 2).ToString("0.00") & " seconds BasketsProduced.count=" & BasketsLoaded.Count & " Available Memory = " & Math.Round(AvailableMem / 1000000, 1) & " MB")
                 ' Below 100,000,000 available bytes (about 100 MB), the report is written and the
                 ' run is stopped.
@@ -298,7 +301,7 @@ Friend Module basSimulator
         Dim totalDelay As Double
         Dim ipu As IPU
         For Each ipu In IPUs.Values
-            Dim ipuStr As String = ipu.xElement.Attribute("N").Value & " " & ipu.xElement.Attribute("T").Value
+            Dim ipuStr As String = ipu.xElement.Attribute("N").Value & " " & GetAttribute(ipu.xElement, "T")
             Dim ltd As Integer = 0
             Dim nexceptions As Integer = 0
             Dim omd As New Dictionary(Of String, List(Of Moves))
@@ -392,11 +395,14 @@ Friend Module basSimulator
         BasketsLoaded = New List(Of Basket)
         Dim fName = gAppPath & "\SimulationReport.txt"
         ' The report file is overwritten as ASCII, and then opened with the program associated
-        ' with .txt.
+        ' with .txt, where there is one (Mono has none: the file stays beside the program).
         Dim ts = fso.OpenTextFile(fName, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
         ts.Write(sb.ToString & vbCrLf & vbCrLf & SimulationLog.ToString)
         ts.Close()
-        Process.Start(fName)
+        Try
+            Process.Start(fName)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Friend Sub SendMessageToLooger(ByVal BusID As Integer, ByVal Sender As Byte, ByVal bb() As Byte)

@@ -14,14 +14,15 @@ Public Class TempAppPath
     End Sub
 
     ''' <summary>
-    ''' Copies the template database and the example installation (Example.cmgx and its .cmex) from
-    ''' the build output into the folder, fills the enumerations as the start does, and opens it in the frmLogger that the program builds,
-    ''' through its own OpenFile, as the start does. Dispose closes it.
+    ''' Copies the template database and the example installation (Example.cmgx, its .cmex, .fsp
+    ''' and .fsa) from the build output into the folder, fills the enumerations as the start does,
+    ''' and opens it in the frmLogger that the program builds, through its own OpenFile, as the
+    ''' start does. Dispose closes it.
     ''' </summary>
     Public Function OpenExample() As frmLogger
         Dim Bin As String = AppDomain.CurrentDomain.BaseDirectory
         IO.File.Copy(IO.Path.Combine(Bin, "Logger2008.mdb"), IO.Path.Combine(Folder, "Logger2008.mdb"))
-        For Each f As String In {"Example.cmgx", "Example.cmex"}
+        For Each f As String In {"Example.cmgx", "Example.cmex", "Example.fsp", "Example.fsa"}
             IO.File.Copy(IO.Path.Combine(Bin, "Installations", f), IO.Path.Combine(Folder, f))
         Next
         basEnums.Initialize()
@@ -33,6 +34,26 @@ Public Class TempAppPath
     End Function
 
     Private Logger As frmLogger
+
+    ''' <summary>Copies files that ship beside the program from the build output into the folder.</summary>
+    Public Sub CopyFromBin(ParamArray Names() As String)
+        For Each f As String In Names
+            IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), IO.Path.Combine(Folder, f))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Lets the forms' timers and messages run, as the program's message loop does, until Condition
+    ''' holds or Seconds have passed; returns Condition.
+    ''' </summary>
+    Public Shared Function PumpUntil(Condition As Func(Of Boolean), Optional Seconds As Double = 30) As Boolean
+        Dim Watch As Stopwatch = Stopwatch.StartNew
+        Do Until Condition() OrElse Watch.Elapsed.TotalSeconds > Seconds
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop
+        Return Condition()
+    End Function
 
     ''' <summary>
     ''' Attaches the stand-in board to the folder (DALTANOR_BOARD) and writes its replies.txt.
