@@ -7,6 +7,12 @@ Public Class LoggingTests
     ' The robot's two cell blocks, which the start asks for with ESC B.
     Private Shared ReadOnly Cells() As String = {"A0 1B 42 30 00 80 80 80 80", "A0 1B 42 31 80 80 80 80"}
 
+    ' What Start Logger runs once the licence enables it, with the board attached.
+    Private Shared Sub StartLogger(app As TempAppPath, frm As frmLogger)
+        app.AttachBoard(Cells)
+        TempAppPath.Run(frm, "TryStartLogger")
+    End Sub
+
     ' A robot text packet: STX text CR, NUL and the robot's counter.
     Private Shared Function Robot(Text As String, Counter As Integer) As String
         Return "A0 02 """ & Text & """ 0D 00 " & Counter.ToString("X2")
@@ -26,8 +32,7 @@ Public Class LoggingTests
     Public Sub StartSubscribesAndTreatsWhatTheLineSends()
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
-            app.AttachBoard(Cells)
-            app.Run(frm, "TryStartLogger")
+            StartLogger(app, frm)
             Assert.True(basLogger.TransMissionOngoing)
             Assert.Contains("C0 09 E0 03 02 1B 50", app.Sent)
             Assert.Contains("A0 09 E0 03 02 1B 50", app.Sent)
@@ -58,8 +63,7 @@ Public Class LoggingTests
     Public Sub StopDrainsSavesAndClosesAndTheNextStartRestoresTheBaskets()
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
-            app.AttachBoard(Cells)
-            app.Run(frm, "TryStartLogger")
+            StartLogger(app, frm)
             Dim Desktop As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
             Assert.True(IO.File.Exists(IO.Path.Combine(Desktop, "Logging.doNotRemove")))
             app.Feed("A0 1B 53 02 ""LBL002"" 00 01", Robot("[CA]", 2), Robot("[TA]", 3), Robot("[PB]", 4))
@@ -75,9 +79,8 @@ Public Class LoggingTests
             Dim Saved As XElement = XDocument.Load(IO.Path.Combine(app.Folder, "SavedSituation.xml")).Root.<Basket>.Single
             Assert.Equal({"8", "LBL002"}, {Saved.@AtNode, Saved.@BarcodeLabel})
 
-            app.AttachBoard(Cells)
             app.Answer("Yes")
-            app.Run(frm, "TryStartLogger")
+            StartLogger(app, frm)
             Assert.Equal({"Robot 1", "LBL002"}, {gBaskets.Single.AtNode.Text, gBaskets.Single.BarcodeLabel})
         End Using
     End Sub
@@ -87,8 +90,7 @@ Public Class LoggingTests
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
             IO.File.WriteAllText(IO.Path.Combine(app.Folder, "DralaliaMode.txt"), "")
-            app.AttachBoard(Cells)
-            app.Run(frm, "TryStartLogger")
+            StartLogger(app, frm)
             Dim Before As Integer = app.Sent.Length
             app.Run(frm, "mnuPausePolling_Click", Nothing, EventArgs.Empty)
             Assert.Contains("A0 09 E0 03 02 1B 70", app.Sent.Substring(Before))
@@ -113,8 +115,7 @@ Public Class LoggingTests
     Public Sub BasketsAnalyzerPrintsAndListsTheVisitsOfALoggedBasket()
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
-            app.AttachBoard(Cells)
-            app.Run(frm, "TryStartLogger")
+            StartLogger(app, frm)
             app.Feed(Robot("[CA]", 1), Robot("[TA]", 2), Robot("[PB]", 3), Robot("[TB]", 4), Robot("[PC]", 5),
                      Robot("[TC]", 6), Robot("[PD]", 7), Robot("[UD]", 8))
             Dim Analyzer As frmBaskets = Logger2008.My.MyProject.Forms.frmBaskets
