@@ -25,27 +25,6 @@ Public Class FileJobsTests
     End Sub
 
     <Fact>
-    Public Sub TheSupervisorLogsInWithPasswordAndMustChooseANewOne()
-        Using app As New TempAppPath
-            Dim frm As frmLogger = app.OpenExample()
-            app.Answer(New Action(Of Form)(Sub(f)
-                                               Dim l As frmLogin = CType(f, frmLogin)
-                                               l.UsernameTextBox.Text = "Supervisor" : l.txtPassword.Text = "password"
-                                               l.OK.PerformClick()
-                                               l.txtNew.Text = "abcd1234" : l.txtConfirm.Text = "abcd1234"
-                                               l.OK.PerformClick()
-                                           End Sub))
-            frm.mnuLoginOperator.PerformClick()
-            ' The login form keeps a recordset of this database; the next test gets a new one.
-            Logger2008.My.MyProject.Forms.frmLogin = Nothing
-            Assert.StartsWith("Supervisor (", frm.lblOperator.Text)
-            Dim Hash As String = Convert.ToBase64String(Security.Cryptography.SHA256.Create.ComputeHash(Text.Encoding.UTF8.GetBytes("abcd1234JalvoNor")))
-            Assert.Equal(Hash, TempAppPath.Query("SELECT Password FROM Operators WHERE [Login Name] = 'Supervisor'"))
-            Assert.Equal("Supervisor", TempAppPath.Query("SELECT OperatorOpening FROM Session"))
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub SupervisorPasswordKeepsTheNewPasswordHexCodedInTheRegistry()
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()

@@ -30,10 +30,11 @@ Public Class ToolFaultsTests
     End Sub
 
     ''' <summary>
-    ''' Two operators added in Operators log in with "password", choose their own and are logged in.
+    ''' The supervisor and two operators added in Operators log in with "password", choose their
+    ''' own (stored hashed) and are logged in, each opening a session.
     ''' </summary>
     <Fact>
-    Public Sub NewOperatorsLogInAndChooseTheirPassword()
+    Public Sub TheSupervisorAndNewOperatorsLogInAndChooseTheirPassword()
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
             app.Answer(New Action(Of Form)(Sub(f)
@@ -47,7 +48,7 @@ Public Class ToolFaultsTests
                            o.cmdClose.PerformClick()
                        End Sub))
             frm.mnuOperators.PerformClick()
-            For Each Name As String In {"Anna", "Bert"}
+            For Each Name As String In {"Supervisor", "Anna", "Bert"}
                 app.Answer(New Action(Of Form)(Sub(f)
                                Dim l As frmLogin = CType(f, frmLogin)
                                l.UsernameTextBox.Text = Name
@@ -61,8 +62,10 @@ Public Class ToolFaultsTests
                 Assert.Equal(Name, gOperator)
                 Assert.StartsWith(Name, frm.lblOperator.Text)
                 Dim r As DAO.Recordset = gDB.OpenRecordset("SELECT * FROM Operators WHERE [Login Name] = '" & Name & "'", DAO.RecordsetTypeEnum.dbOpenDynaset)
-                Assert.NotEqual("password", r.Fields("Password").Value.ToString)
+                Dim Hash As String = Convert.ToBase64String(Security.Cryptography.SHA256.Create.ComputeHash(Text.Encoding.UTF8.GetBytes(Name & "-2026JalvoNor")))
+                Assert.Equal(Hash, r.Fields("Password").Value.ToString)
             Next
+            Assert.Equal("Supervisor,Anna,Bert", TempAppPath.Query("SELECT OperatorOpening FROM Session ORDER BY Counter"))
             Assert.Equal(0, app.Unanswered)
         End Using
     End Sub
