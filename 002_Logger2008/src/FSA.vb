@@ -190,10 +190,10 @@ Module FSA
                             End If
                         ElseIf vn = "format" Then  'v= ##0.0
                             ni.Format = v
-                            ' Decimals is the text after the first dot, so "##0.00" gives 2. A
-                            ' format without a dot makes s(1) out of range and stops the parse.
+                            ' Decimals counts the characters after the first dot, so "##0.00" gives
+                            ' 2. A format without a dot makes s(1) out of range and stops the parse.
                             Dim s As String() = Split(v, ".")
-                            ni.Decimals = Val(s(1))
+                            ni.Decimals = Len(s(1))
                         ElseIf vn = "UM" Then
                             ni.Unit = v
                         ElseIf vn = "target" Then

@@ -427,10 +427,9 @@ Public Partial Class frmBaskets
                             .Add(GetTextField("BarCodes", r))
                             sec = GetNumericField("Difference", r)
                             If sec > 0 Then
-                                ' Date ticks are 100 ns, so the value is read as hundreds of
-                                ' seconds. Difference 36 gives 36×10^9 ticks, which is 3,600
-                                ' seconds and shows as the short time 01:00.
-                                Dim d As Date = New Date(sec * 10 ^ 9)
+                                ' Difference is in seconds, each 10^7 ticks of 100 ns, so 3,600
+                                ' shows as the short time 01:00.
+                                Dim d As Date = New Date(sec * 10 ^ 7)
                                 str = d.ToShortTimeString
                             Else
                                 str = ""

@@ -143,10 +143,9 @@ Public Class frmVisits
                             sss = ""
                             AID = GetNumericField("Residence", rsB)
                             If AID > 0 Then
-                                ' Each Residence unit becomes 10^9 ticks of 100 ns, which is 100
-                                ' seconds, so 3 shows as 00:05. The short time format drops
-                                ' seconds and wraps past 24 hours.
-                                Dim dd As New Date(AID * 10 ^ 9)
+                                ' Residence is in seconds, each 10^7 ticks of 100 ns. The short
+                                ' time format drops seconds and wraps past 24 hours.
+                                Dim dd As New Date(AID * 10 ^ 7)
                                 sss = dd.ToShortTimeString
                             End If
 

@@ -118,15 +118,24 @@ Public Class LoggingTests
             StartLogger(app, frm)
             app.Feed(Robot("[CA]", 1), Robot("[TA]", 2), Robot("[PB]", 3), Robot("[TB]", 4), Robot("[PC]", 5),
                      Robot("[TC]", 6), Robot("[PD]", 7), Robot("[UD]", 8))
+            ' Both are in seconds: the first visit lasted 20 minutes, and the basket came an hour
+            ' after the one before.
+            Dim rs As DAO.Recordset = gDB.OpenRecordset("Visits", DAO.RecordsetTypeEnum.dbOpenDynaset)
+            rs.Edit() : rs.Fields("Residence").Value = 1200 : rs.Update()
+            rs = gDB.OpenRecordset("Baskets", DAO.RecordsetTypeEnum.dbOpenDynaset)
+            rs.Edit() : rs.Fields("Difference").Value = 3600 : rs.Update()
             Dim Analyzer As frmBaskets = Logger2008.My.MyProject.Forms.frmBaskets
             Try
                 Analyzer.Show()
+                Assert.Equal(#1:00:00 AM#.ToShortTimeString, Analyzer.lstBox.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Last.Text)
                 Analyzer.lstBox.Items(0).Selected = True
                 Analyzer.mnuPrintout.PerformClick()
                 Dim Printout As String = IO.Directory.GetFiles(IO.Path.Combine(app.Folder, "Basket Reports")).Single
                 Assert.Contains("Tank 2", IO.File.ReadAllText(Printout))
                 Analyzer.mnuVisits.PerformClick()
-                Assert.Equal({"Tank 1", "Tank 2"}, Logger2008.My.MyProject.Forms.frmVisits.lstBox.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                Dim Visits As ListView.ListViewItemCollection = Logger2008.My.MyProject.Forms.frmVisits.lstBox.Items
+                Assert.Equal({"Tank 1", "Tank 2"}, Visits.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                Assert.Equal(#12:20:00 AM#.ToShortTimeString, Visits(0).SubItems(1).Text)
             Finally
                 Logger2008.My.MyProject.Forms.frmVisits.Close()
                 Logger2008.My.MyProject.Forms.frmBrowser.Close()

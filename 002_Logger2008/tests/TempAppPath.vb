@@ -15,9 +15,9 @@ Public Class TempAppPath
 
     ''' <summary>
     ''' Copies the template database and the example installation (Example.cmgx, its .cmex, .fsp
-    ''' and .fsa) from the build output into the folder, fills the enumerations as the start does,
-    ''' and opens it in the frmLogger that the program builds, through its own OpenFile, as the
-    ''' start does. Dispose closes it.
+    ''' and .fsa) from the build output into the folder, fills the enumerations and log settings as
+    ''' the start does, and opens it in the frmLogger that the program builds, through its own
+    ''' OpenFile, as the start does. Dispose closes it.
     ''' </summary>
     Public Function OpenExample() As frmLogger
         Dim Bin As String = AppDomain.CurrentDomain.BaseDirectory
@@ -26,6 +26,7 @@ Public Class TempAppPath
             IO.File.Copy(IO.Path.Combine(Bin, "Installations", f), IO.Path.Combine(Folder, f))
         Next
         basEnums.Initialize()
+        basLogSettings.Initialize()
         Logger = Logger2008.My.MyProject.Forms.frmLogger
         ' As Load does, the recent files are listed after the fixed items of the File menu.
         GetType(frmLogger).GetField("FirstRecentIndex", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Logger, Logger.mnuFile.DropDownItems.Count)

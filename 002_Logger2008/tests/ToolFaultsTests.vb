@@ -123,8 +123,8 @@ Public Class ToolFaultsTests
 
     ''' <summary>
     ''' Synchronize with FSA file on an export that changes instrument 1, drops instrument 2 and
-    ''' alarm 3 and brings instrument 5 and alarm 6: the tree and the .cmgx follow, and the graphics
-    ''' draw the tree's instruments.
+    ''' alarm 3 and brings instrument 5 (two decimals) and alarm 6: the tree and the .cmgx follow, and
+    ''' the graphics draw the tree's instruments.
     ''' </summary>
     <Fact>
     Public Sub SynchronizeWithFsaFileAndTheGraphicsDrawTheTree()
@@ -142,6 +142,7 @@ Public Class ToolFaultsTests
             Assert.Equal({1US, 5US}, GetNodeInfosOfXmlName("Instrument").Select(Function(ni) ni.DralaliaBusId).OrderBy(Function(u) u).ToArray)
             Assert.Equal({6US}, GetNodeInfosOfXmlName("Digital_Alarm").Select(Function(ni) ni.DralaliaBusId).ToArray)
             Assert.Equal("°F", GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 1).Unit)
+            Assert.Equal(2, GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 5).Decimals)
             Assert.Contains("DralaliaBusId=""5""", IO.File.ReadAllText(IO.Path.Combine(app.Folder, "Example.cmgx")))
             Using b As New System.Drawing.Bitmap(400, 400)
                 gGraphics.pnlLine.DrawToBitmap(b, New System.Drawing.Rectangle(0, 0, 400, 400))
