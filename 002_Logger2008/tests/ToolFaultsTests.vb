@@ -98,7 +98,6 @@ Public Class ToolFaultsTests
     Public Sub LogSettingsBackupFolderGetsACopyOfTheDatabaseAtClose()
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
-            basLogSettings.Initialize()
             Dim Backup As String = IO.Path.Combine(app.Folder, "Backup")
             IO.Directory.CreateDirectory(Backup)
             app.Answer(New Action(Of Form)(Sub(f)

@@ -69,7 +69,6 @@ Public Class ToolJobsTests
     Public Sub LogSettingsSavesTheNewFileNameOfTheLog()
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
-            basLogSettings.Initialize()
             ' Log Settings is shown in Dralalia mode, which the refresh of the controls reads.
             IO.File.WriteAllText(IO.Path.Combine(app.Folder, "DralaliaMode.txt"), "")
             frm.EnableControls()
