@@ -175,7 +175,7 @@ Public Class frmVisits
                                     .Add(sss)
                                     Dim f() As String
 
-                                    f = Split("Average Max Min", " ")
+                                    f = Split("Average Min Max", " ")
                                     Dim i As Integer
 
                                     Dim s1 As String

@@ -124,6 +124,9 @@ Public Class LoggingTests
             rs.Edit() : rs.Fields("Residence").Value = 1200 : rs.Update()
             rs = gDB.OpenRecordset("Baskets", DAO.RecordsetTypeEnum.dbOpenDynaset)
             rs.Edit() : rs.Fields("Difference").Value = 3600 : rs.Update()
+            ' The first visit's instrument, with a Min and a Max that differ.
+            rs = gDB.OpenRecordset("Visit Values", DAO.RecordsetTypeEnum.dbOpenDynaset)
+            rs.Edit() : rs.Fields("Average").Value = 50 : rs.Fields("Min").Value = 40 : rs.Fields("Max").Value = 60 : rs.Update()
             Dim Analyzer As frmBaskets = Logger2008.My.MyProject.Forms.frmBaskets
             Try
                 Analyzer.Show()
@@ -136,6 +139,7 @@ Public Class LoggingTests
                 Dim Visits As ListView.ListViewItemCollection = Logger2008.My.MyProject.Forms.frmVisits.lstBox.Items
                 Assert.Equal({"Tank 1", "Tank 2"}, Visits.Cast(Of ListViewItem).Select(Function(i) i.Text))
                 Assert.Equal(#12:20:00 AM#.ToShortTimeString, Visits(0).SubItems(1).Text)
+                Assert.Equal({"Temperature tank 1", "50", "40", "60"}, {3, 5, 6, 7}.Select(Function(i) Visits(0).SubItems(i).Text))
             Finally
                 Logger2008.My.MyProject.Forms.frmVisits.Close()
                 Logger2008.My.MyProject.Forms.frmBrowser.Close()

@@ -135,13 +135,14 @@ Public Class ToolFaultsTests
                 "<AlarmsQuery><lb>5</lb><description_a>pH tank 1</description_a><_cod>1</_cod><POSITION>1</POSITION><format>#0.00</format><UM>pH</UM><target>1</target></AlarmsQuery>" &
                 "<AlarmsQuery><lb>6</lb><description_a>Level high tank 1</description_a><_cod>15</_cod><POSITION>1</POSITION><target>1</target></AlarmsQuery>" &
                 "</Root>")
-            app.Answer(Fsa, "B", "No")
+            app.Answer(Fsa, "No")
             frm.mnuSynchronizeWithFSAFile.PerformClick()
             Assert.Equal(0, app.Unanswered)
             Assert.Equal({1US, 5US}, GetNodeInfosOfXmlName("Instrument").Select(Function(ni) ni.DralaliaBusId).OrderBy(Function(u) u).ToArray)
             Assert.Equal({6US}, GetNodeInfosOfXmlName("Digital_Alarm").Select(Function(ni) ni.DralaliaBusId).ToArray)
             Assert.Equal("°F", GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 1).Unit)
             Assert.Equal(2, GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 5).Decimals)
+            Assert.Equal({"Tank 1"}, GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 1).AffectedPositions.Select(Function(n) n.Text))
             Assert.Contains("DralaliaBusId=""5""", IO.File.ReadAllText(IO.Path.Combine(app.Folder, "Example.cmgx")))
             Using b As New System.Drawing.Bitmap(400, 400)
                 gGraphics.pnlLine.DrawToBitmap(b, New System.Drawing.Rectangle(0, 0, 400, 400))
