@@ -223,8 +223,9 @@ namespace DaltaNor
                     }
 
                     byte risposta;
-                    // After the send, keeps polling until the device reports YES or ERROR. Only
-                    // ERROR leads to a retry.
+                    // After the send, keeps polling until the device reports YES or ERROR, or
+                    // gives up with false after 4 s. Only ERROR leads to a retry.
+                    DateTime inizioAttesa = DateTime.Now;
                     do
                     {
                         risposta = getStatus();
@@ -236,7 +237,9 @@ namespace DaltaNor
                         }
                            
                     }
-                    while (risposta != ERROR);
+                    while (risposta != ERROR && (DateTime.Now - inizioAttesa) < TIMEOUT_MS);
+                    if (risposta != ERROR)
+                        return false;
                 }
                 else
                     return false;
