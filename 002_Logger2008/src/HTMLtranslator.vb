@@ -108,12 +108,21 @@ Public Class HTMLtranslator
 
             Dim str As String
             str = doc.OuterXml
-            str = "<!DOCTYPE html PUBLIC '-//W3C//DTD XHTML 1.1//EN' 'http://www.w3.org/TR/xhtml11/DTD/xhtml11.dtd'>" + str
+            Dim dt As String = "<!DOCTYPE html PUBLIC '-//W3C//DTD XHTML 1.1//EN' 'http://www.w3.org/TR/xhtml11/DTD/xhtml11.dtd'>"
+            If str.StartsWith("<?xml") Then
+                str = str.Insert(str.IndexOf("?>") + 2, vbCrLf & dt)
+            Else
+                str = dt + str
+            End If
             Dim ts As Scripting.TextStream
             ' True creates T if it is missing; TristateFalse writes it as ASCII.
             ts = fso.OpenTextFile(T, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
-            ts.Write(str)
-            ts.Close()
+            Try
+                ts.Write(str)
+            Finally
+                ts.Close()
+            End Try
+            CreateHTML = True
         Catch ex As Exception
             If Not gExec Then MsgBox(ex.Message)
         End Try
