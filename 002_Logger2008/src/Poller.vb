@@ -44,10 +44,14 @@ Friend Class Poller
 
     ' Get a reference to all Packets received since the last times used and resets the list
     Friend Function GetAllPackets() As List(Of clsPacket)
-        Dim TotalPackets As List(Of clsPacket) = Packets
+        Dim TotalPackets As List(Of clsPacket)
 
-        ' The caller gets the old list; later packets go into the new one.
-        Packets = New List(Of clsPacket)
+        SyncLock LockObject
+            TotalPackets = Packets
+
+            ' The caller gets the old list; later packets go into the new one.
+            Packets = New List(Of clsPacket)
+        End SyncLock
         Return TotalPackets
     End Function
 
@@ -163,8 +167,13 @@ Friend Class Poller
         ' Debug dump of the whole buffer once it holds more than 400 packets.
         If Packets.Count > 400 AndAlso gExec = False Then
             Dim ctr As Integer = 0
+            Dim snapshot() As clsPacket
 
-            For Each m In Packets
+            SyncLock LockObject
+                snapshot = Packets.ToArray()
+            End SyncLock
+
+            For Each m In snapshot
                 ctr += 1
 
                 Debug.Print(ctr.ToString("0000") & " = " & m.PacketString)
@@ -364,15 +373,16 @@ Friend Class Poller
                 LogEvent("Packets=" & PacketsCounter & " SkippedValues=" & SkipCount & " Instructions=" & instructionsCounter & _
                          " MissedInstrs=" & missedInstructions & " PacksBuffer=" & Packets.Count & _
                          " Treat=Pack-Skip-Packsbuffer: " & treatedPackets & " = " & PacketsCounter - SkipCount - Packets.Count & _
-                         " LoopAvg=" & Math.Round(accPollTime / frq / 1000) & " " & Chr(181) & "s" & _
+                         " LoopAvg=" & Math.Round(accPollTime / frq * 1000) & " " & Chr(181) & "s" & _
                          " TreatAvg=" & Math.Round(treatTime / treatedPackets, 1) & " ms" & _
                          " TreatInstrAvg=" & Math.Round(treatInstrumentsTime / treatInstruments, 1) & " ms" & _
                          " TreatParamAvg=" & Math.Round(treatedParametersTime / treatedParameters, 1) & " ms" & _
-                         " PacketsFreq=" & Math.Round(500 / timer.Elapsed.TotalSeconds, 1) & " Hz" & _
+                         " PacketsFreq=" & Math.Round(frq / timer.Elapsed.TotalSeconds, 1) & " Hz" & _
                           " LoopsPerPacket=" & loopCounter \ PacketsCounter)
 
                 ' Restarted at each report, so PacketsFreq covers the time since the last report.
                 timer = Stopwatch.StartNew
+                accPollTime = 0
             End If
         Else
             ' With polling debug info off, all counters are reset every 1000 packets.
