@@ -38,11 +38,15 @@ Module RegistryActions
                 sKeyVal = Chr(34) & sAppPath & Chr(34) & " " & Chr(34) & "%1" & Chr(34) & " "
                 oRegSubKey.SetValue("", sKeyVal, RegistryValueKind.String)
 
+                SaveSetting(gAppPath & "\Logger2008", "File Association", My.User.Name, "1")
+
             Catch ex As Exception
                 Stop
+            Finally
+                If oRegSubKey IsNot Nothing Then oRegSubKey.Close()
+                If oRegistry IsNot Nothing Then oRegistry.Close()
+                If oRegistryThisHost IsNot Nothing Then oRegistryThisHost.Close()
             End Try
-
-            SaveSetting(gAppPath & "\Logger2008", "File Association", My.User.Name, "1")
         End If
     End Sub
 
