@@ -5,8 +5,6 @@ Module basAnalyzeLog
     ''' put with the take that follows it, and writes the gaps to AnalyzedLog.txt.
     ''' </summary>
     Public Sub AnalyzeLogTakeAndPut(ByVal region As String, ByVal path As String)
-        region = "KOPQRST"
-        path = "C:\Dralalia 2011\40273_3M\Log.txt"
 
         Dim fileWithPath As String
         Dim sb As New System.Text.StringBuilder
