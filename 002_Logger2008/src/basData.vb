@@ -54,6 +54,7 @@ Module basData
             Dim ts As TextStream = fso.OpenTextFile(SwapPath, IOMode.ForReading)
             If ts.AtEndOfStream Then
                 LogEvent("Backup of database failed: File '" & SwapPath & "' is empty.")
+                ts.Close()
             Else
                 Dim ss As String = ts.ReadAll
                 ts.Close()
@@ -164,7 +165,7 @@ Module basData
             ' together in that order, or numbering restarts inside the session.
             Dim rs As Recordset = gDB.OpenRecordset("Baskets", RecordsetTypeEnum.dbOpenDynaset)
             With rs
-                .MoveFirst()
+                If Not .EOF Then .MoveFirst()
                 Dim counter As Integer = 0
                 Dim Session As Integer = 0
                 Dim jndex As Integer = 0
@@ -692,8 +693,9 @@ Module basData
         With rObjects
             .MoveFirst()
             Do Until .EOF
-                ' Rows whose IX is no longer in the tree get Removed set to today on every call.
-                If Not NodesByNodeID.ContainsKey(.Fields("IX").Value) Then
+                ' Rows whose IX is no longer in the tree get Removed set to today, unless a date is
+                ' already stored.
+                If Not NodesByNodeID.ContainsKey(.Fields("IX").Value) AndAlso GetDateField("Removed", rObjects).Year = 1 Then
                     'Object has been deleted
                     .Edit()
                     .Fields("Removed").Value = gNow.Date
@@ -803,10 +805,9 @@ Module basData
             rLast.MoveFirst()
             Do Until rLast.EOF
                 Dim login As String = rLast.Fields("[Login name]").Value.ToString
-                ' InStr matches substrings, so any login contained in "Operator Opening Operator
-                ' Closing" is skipped, not only those two names. SaveIntervention stores "Operator
-                ' Opening" when nobody is logged in.
-                If InStr("Operator Opening Operator Closing", login) = 0 Then
+                ' Only the logins "Operator Opening" and "Operator Closing" are skipped.
+                ' SaveIntervention stores "Operator Opening" when nobody is logged in.
+                If login <> "Operator Opening" AndAlso login <> "Operator Closing" Then
                     ' Single quotes are doubled to keep the values valid Jet string literals.
                     Dim s As String = "[Login Name] = '" & Replace(login, "'", "''") & _
                                       "' AND Password = '" & Replace(rLast.Fields("Password").Value.ToString(), "'", "''") & "'"
@@ -822,6 +823,9 @@ Module basData
                         Try
                             rNew.Update()
                         Catch ex As Exception
+                            rNew.Close()
+                            rLast.Close()
+                            gLDB.Close()
                             Return False
                         End Try
                     End If
@@ -886,12 +890,13 @@ Module basData
         If CurrentSession > 0 Then
             If gExec Then On Error Resume Next Else On Error GoTo 0
             With rBaskets
-                ' -1 adds a new row; any other id edits the row found by Counter.
+                ' -1, or an id not found by Counter, adds a new row; any other id edits the row
+                ' found by Counter.
                 If b.BasketID = -1 Then
                     .AddNew()
                 Else
                     .FindFirst("Counter=" & b.BasketID)
-                    .Edit()
+                    If .NoMatch Then .AddNew() Else .Edit()
                 End If
 
                 Dim IncompleteBasket As String = gTR("Incomplete Basket")
@@ -918,7 +923,7 @@ Module basData
                 .Fields("Exited").Value = b.Exited
                 .Fields("Barcode").Value = b.BarcodeLabel
 
-                If b.Number < 0 Then
+                If b.Number < 0 AndAlso Not b.Description.Contains(IncompleteBasket) Then
                     swap = ""
                     If b.Description.Length > 0 Then swap = vbCrLf
                     b.Description &= swap & IncompleteBasket
@@ -1151,6 +1156,7 @@ Module basData
                 rs.Fields("ID").Value = ni.ID
                 rs.Update()
             Next
+            rs.Close()
         End If
         ' The timing goes only to debug output.
         Debug.Print("SaveAlarmCheckMarks = " & s.ElapsedMilliseconds)

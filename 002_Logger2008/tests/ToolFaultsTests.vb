@@ -14,18 +14,20 @@ Public Class ToolFaultsTests
         Using app As New TempAppPath
             Dim frm As frmLogger = app.OpenExample()
             Dim r As DAO.Recordset = gDB.OpenRecordset("Operators", DAO.RecordsetTypeEnum.dbOpenDynaset)
-            r.AddNew()
-            r.Fields("[Login name]").Value = "Anna"
-            r.Fields("Password").Value = "password"
-            r.Update()
+            ' "Opera" is part of "Operator Opening", whose rows are not carried over.
+            For Each Name As String In {"Anna", "Opera"}
+                r.AddNew()
+                r.Fields("[Login name]").Value = Name
+                r.Fields("Password").Value = "password"
+                r.Update()
+            Next
             app.Answer("Yes", "OK")
             frm.mnuStartNewDB.PerformClick()
             Assert.Single(IO.Directory.GetFiles(IO.Path.Combine(app.Folder, "Databases")))
             Assert.Equal(0, app.Unanswered)
             r = gDB.OpenRecordset("SELECT * FROM Settings WHERE Setting = 'Max Database Size MB'", DAO.RecordsetTypeEnum.dbOpenDynaset)
             Assert.Equal(1000, CInt(r.Fields("Value").Value))
-            r = gDB.OpenRecordset("SELECT * FROM Operators WHERE [Login Name] = 'Anna'", DAO.RecordsetTypeEnum.dbOpenDynaset)
-            Assert.False(r.EOF)
+            Assert.Equal("Supervisor,Anna,Opera", TempAppPath.Query("SELECT [Login Name] FROM Operators ORDER BY Id"))
         End Using
     End Sub
 
