@@ -101,6 +101,9 @@ Module basDestinationsTable
               Dim p1 As String = Mid(sNodePath, i + 1, q - i - 1)
               If InStr(p1, "(") > 0 OrElse InStr(p1, ")") > 0 Then
                 If Not gExec Then Stop
+                Dests.Clear()
+                Origs.Clear()
+                Exit For
               ElseIf InStr(p1, "*") > 0 Then
                 If Not gExec Then Stop
               Else
