@@ -115,11 +115,13 @@ Partial Module basDocumentation
     Friend Sub CheckAndProduceImages()
         If GetSetting(My.Application.Info.Title, "Help", "ImagesProduced", "NO") = "NO" Then
 
+            Dim canProduce As Boolean = Not TransMissionOngoing AndAlso fso.FileExists(gAppPath & "\Help\Help.cmgx")
             produceImages()
 
-            ' Written after produceImages returns, also when it was aborted or the help file was
-            ' missing.
-            SaveSetting(My.Application.Info.Title, "Help", "ImagesProduced", "YES")
+            ' Written only when produceImages could run and was not aborted.
+            If canProduce AndAlso Not Abort Then
+                SaveSetting(My.Application.Info.Title, "Help", "ImagesProduced", "YES")
+            End If
         End If
     End Sub
 
@@ -474,7 +476,10 @@ Partial Module basDocumentation
         ImageTimer.Start()
         Do Until imageTaken
             Application.DoEvents()
-            If Abort Then Exit Do
+            If Abort Then
+                ImageTimer.Stop()
+                Exit Do
+            End If
         Loop
         imageTaken = False
     End Sub
@@ -491,6 +496,7 @@ Partial Module basDocumentation
         End If
 
         ImageTimer.Stop()
+        If Abort Then Exit Sub
         Dim r As New Rectangle
         Dim t As System.Drawing.Imaging.ImageFormat = Drawing.Imaging.ImageFormat.Jpeg
         ' Unlisted extensions are saved as JPEG while keeping their own file extension.
@@ -537,6 +543,8 @@ Partial Module basDocumentation
 
         ' Overwrites any existing image of the same name in the current language folder.
         b1.Save(gAppPath & "\Help\" & CurrentLanguage & "\" & imgInfo.Name & "." & imgInfo.Extension, t)
+        g.Dispose()
+        b1.Dispose()
         imageTaken = True
         imageCount += 1
     End Sub
@@ -583,6 +591,7 @@ Partial Module basDocumentation
                         i = InStr(s, " ")
                         If i > 0 Then
                             name = Left(s, i - 1)
+                            newText += s
                         Else
                             newText += gTR(iniNich.PositionType)
                         End If
@@ -597,15 +606,15 @@ Partial Module basDocumentation
                     newText = gTR(x.GetAttribute("Type"))
                     i = InStr(s, " ")
                     If i > 0 Then
-                        ' Appends the text after the first space with the surrounding spaces
-                        ' trimmed.
-                        newText += Mid(s, i).Trim
+                        ' Appends a space and the text after the first space with the surrounding
+                        ' spaces trimmed.
+                        newText += " " & Mid(s, i).Trim
                     End If
                 Case "Robot"
                     newText = gTR(x.GetAttribute("Type"))
                     i = InStr(s, " ")
                     If i > 0 Then
-                        newText += Mid(s, i).Trim
+                        newText += " " & Mid(s, i).Trim
                     End If
                 Case "Cleaning_Line"
                     newText = gTR("Cleaning Line")
