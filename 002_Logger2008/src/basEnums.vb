@@ -125,18 +125,19 @@ Module basEnums
   Public AlarmTypes() As String
 
   ''' <summary>
-  ''' Fills InterventionTypes and MaintenanceCriteriaTypes. Until this runs, both arrays are
+  ''' Fills InterventionTypes, MaintenanceCriteriaTypes and AlarmTypes. Until this runs, these arrays are
   ''' Nothing.
   ''' </summary>
   Sub Initialize()
     LoadInterventionTypes()
     LoadMaintenanceCriteriaTypes()
+    LoadAlarmTypes()
   End Sub
 
   Private Sub LoadMaintenanceCriteriaTypes()
     ' Each index equals a dralaliaMaintenanceCriteria value, so an enum value or combobox index maps
     ' straight to its text.
-    ReDim MaintenanceCriteriaTypes(6)
+    ReDim MaintenanceCriteriaTypes(5)
     MaintenanceCriteriaTypes(0) = "No Maintenance"
     '' Starting with optional values to obtain a right combobox even without real options active
     MaintenanceCriteriaTypes(1) = "Number of Baskets Handled"
