@@ -348,10 +348,12 @@ Class Visit
         ' passed in.
         If VisitValues.ContainsKey(InstrumentID) Then
             Dim Sum As Double = 0
+            Dim First As Boolean = True
             For Each d As Double In VisitValues(InstrumentID)
                 Sum += d
                 AllValues += " " & RoundDoubleToSignificantDigits(d, 4).ToString
-                If Max = 0 Then
+                If First Then
+                    First = False
                     Max = d
                     Min = d
                 Else
@@ -541,7 +543,7 @@ End Class
             Dim AlarmNode As TreeNode = Nothing
             If PublicDictionariesListsObjects.NodesByBusId.ContainsKey(alarm.BusID) Then AlarmNode = PublicDictionariesListsObjects.NodesByBusId(alarm.BusID)
             If Not AlarmNode Is Nothing Then
-                If AlarmNode.Text = "01 Vasca" Then
+                If AlarmNode.Text = "01 Vasca" AndAlso System.Diagnostics.Debugger.IsAttached Then
                     System.Diagnostics.Debugger.Break()
                 End If
                 If AlarmNode.Checked Then
