@@ -25,7 +25,7 @@ Module basGlobal
   Public Const INTERNET_CONNECTION_OFFLINE As Long = &H20
   Public Const INTERNET_CONNECTION_CONFIGURED As Long = &H40
 
-  Public Declare Function InternetGetConnectedState Lib "wininet" (ByRef dwFlags As Long, ByVal dwReserved As Long) As Long
+  Public Declare Function InternetGetConnectedState Lib "wininet" (ByRef dwFlags As Integer, ByVal dwReserved As Integer) As Integer
 
   Public Function gNow() As Date
     ' In the built program errors here are skipped. When running from the source folder they are
@@ -286,6 +286,7 @@ Module basGlobal
       x = arr(i)
       If Len(CompactEnumerationString) = 0 Then
         CompactEnumerationString = Format(x, v)
+        k = x - 1
       Else
         ' k = m marks that the previous value continued a run, which is closed with "-m" when the
         ' run breaks.
@@ -296,7 +297,7 @@ Module basGlobal
             CompactEnumerationString &= "-" & Format(m, v)
           End If
           CompactEnumerationString &= ", " & Format(x, v)
-          k = 0
+          k = x - 1
         End If
       End If
       ' A run reaching the last value is closed here because no later value will break it.
@@ -339,7 +340,7 @@ Module basGlobal
       ' count. For example, 123.456 with 4 gives 123.5, and with 2 (N > 100) it gives 123. Below 1
       ' the count acts as decimal places: 0.01234 with 2 gives 0.01.
       N = Math.Abs(CInt(R))
-      If N > Math.Pow(10, S) Then
+      If N >= Math.Pow(10, S) Then
         S = 0
       Else
         For I = 0 To CInt(Significant)
@@ -706,10 +707,10 @@ Module basGlobal
   End Function
 
   Friend Function TestInternetConnection() As Boolean
-    Dim Flags As Long = 0
-    Dim x As Long
+    Dim Flags As Integer = 0
+    Dim x As Integer
     If gExec Then On Error Resume Next Else On Error GoTo 0
-    x = InternetGetConnectedState(Flags, 0&)
+    x = InternetGetConnectedState(Flags, 0)
     ' The result comes from the flag bits, not the return value. Offline, RAS-only or
     ' configured-only flags give False.
     TestInternetConnection = ((Flags And INTERNET_CONNECTION_MODEM) = INTERNET_CONNECTION_MODEM) Or ((Flags And INTERNET_CONNECTION_LAN) = INTERNET_CONNECTION_LAN) Or ((Flags And INTERNET_CONNECTION_PROXY) = INTERNET_CONNECTION_PROXY)
@@ -720,7 +721,7 @@ Module basGlobal
     If gExec Then On Error Resume Next Else On Error GoTo 0
     DescendantNodesOfXmlName = New List(Of TreeNode)
     If gDoc Is Nothing Then Exit Function
-    For Each Y As XmlNode In gDoc.DocumentElement.SelectNodes("descendant::Position")
+    For Each Y As XmlNode In gDoc.DocumentElement.SelectNodes("descendant::" & XmlName)
       x = Y
       If NodesByXml.ContainsKey(x) Then DescendantNodesOfXmlName.Add(NodesByXml(x))
     Next
@@ -747,6 +748,8 @@ Module basGlobal
     Dim lo As New Point(0, 0)
     gr.CopyFromScreen(lo, lo, sz)
     bm.Save(gAppPath & "\screenGrab.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+    gr.Dispose()
+    bm.Dispose()
   End Sub
 
 #Region "Checking and Activating MS Office Applications"
@@ -765,8 +768,8 @@ Module basGlobal
         prgID = "Word.Application"
     End Select
     reg = Registry.ClassesRoot
-    key = reg.OpenSubKey("Word.Application")
-    isInstalled = key Is Nothing
+    key = reg.OpenSubKey(prgID)
+    isInstalled = key IsNot Nothing
     reg.Close()
   End Function
 
