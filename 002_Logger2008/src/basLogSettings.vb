@@ -193,7 +193,7 @@ Module basLogSettings
             If x.@multiple Is Nothing Then
                 Dim s() As String
                 Dim [step] As Integer = 1
-                Dim newvalue As String = "0"
+                Dim newvalue As String = x.@Value
                 Dim values As String = x.@values
                 Dim curval As String = y.@Value
                 ' Group elements such as Include have no values attribute. These, and saved
