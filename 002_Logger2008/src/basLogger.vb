@@ -371,6 +371,7 @@ Module basLogger
             Txt &= s & "Barcode = " & Ba.BarcodeLabel
             If Ba.Remark Then
                 Txt &= " " & gTR("REMARK").ToUpper
+                excepciones = ""
                 For Each al As Alarm In Ba.Alarms
                     excepciones &= s & vbTab & al.Label
                 Next
@@ -663,7 +664,7 @@ Module basLogger
                                 My.Computer.Audio.Play(pwav)
                             End If
                         End If
-                        Dim s2 As String = multipleReadings.Root.Elements("Labels").@LBactivate
+                        Dim s2 As String = If(multipleReadings.Root.Elements("Labels").@LBactivation, multipleReadings.Root.Elements("Labels").@LBactivate)
                         If s2.Length Then
                             Dim lci As String = multipleReadings.Root.Elements("Labels").@LCI
                             If lci.Length Then
@@ -813,7 +814,7 @@ Module basLogger
             Try
                 tn = NodesByXml(RobotNodes(0))
             Catch ex As Exception
-                Exit Function
+                Exit For
             End Try
             RobotNodes.Remove(RobotNodes(0))
             Dim ni As clsNodeInfo = tn.Tag
@@ -863,13 +864,13 @@ Module basLogger
                 frmLogger.TreatMessages()
                 If receivedCells Then Exit Do
                 If sw.ElapsedMilliseconds > timeOut Then
-                    If basLogSettings.LogSettings.Elements("Include").Elements("Received_Cells").Value = "1" Then
+                    If basLogSettings.LogSettings.Root.Elements("Include").Elements("Received_Cells").@Value = "1" Then
                         LogEvent("Could not get cells for robot " & rob.Node.Text)
                     End If
                     Return False
                 End If
             Loop
-            If basLogSettings.LogSettings.Elements("Include").Elements("Received_Cells").Value = "1" Then
+            If basLogSettings.LogSettings.Root.Elements("Include").Elements("Received_Cells").@Value = "1" Then
                 s = rob.Node.Text & " received cells after " & sw.ElapsedMilliseconds & " ms."
                 LogEvent(s)
             End If
@@ -1079,7 +1080,7 @@ Module basLogger
         If ba.Code = 0 OrElse ba.Number < 0 Then Return Nothing
         destinations = BasketDests(ba.Code)(ba.Origin)
         If destinations Like "(*)" Then
-            destinations = Mid(destinations, 2, destinations.Length - 2)
+            destinations = Replace(Replace(destinations, "(", ""), ")", "")
         ElseIf destinations Like "?(*)*" Or destinations Like "*(*)?" Then
             If Not gExec Then Stop
         ElseIf destinations.Length > 1 Then
@@ -1134,7 +1135,7 @@ Module basLogger
         Dim sourcePosID As String
         For Each s In oPos
             If s Like "(*)" Then
-                s = Mid(s, 2, s.Length - 2)
+                s = Replace(Replace(s, "(", ""), ")", "")
             ElseIf s Like "?(*)*" Or s Like "*(*)?" Then
                 If Not gExec Then Stop
             ElseIf s.Length > 1 Then
@@ -1307,7 +1308,7 @@ Module basLogger
     End Sub
 
     Private Sub SendFlagBadBasketToIPU(ByVal Robot As TreeNode, ByVal pi As clsNodeInfo)
-        If IPUAlarmFlag > 0 Then
+        If IPUAlarmFlag > 0 AndAlso Robot IsNot Nothing Then
             If pi.Baskets.Count > 0 Then
                 Dim ri As clsNodeInfo = Robot.Tag
                 If ri.Type = "Robot" Then
@@ -1315,7 +1316,7 @@ Module basLogger
                     If pi.LastTake(ba) Then
                         If ba.Remark Then
                             SendFlag(ri.DralaliaBusAddress, IPUAlarmFlag, &HE0, True)
-                            If basLogSettings.LogSettings.Elements("Include").Elements("Sent_Flag_For_Bad_Basket").@Value = "1" Then
+                            If basLogSettings.LogSettings.Root.Elements("Include").Elements("Sent_Flag_For_Bad_Basket").@Value = "1" Then
                                 LogEvent("Sent Flag " & IPUAlarmFlag & " ON for basket " & ba.BasketID & " code = " & ba.Code)
                             End If
                         End If
@@ -1368,7 +1369,8 @@ Module basLogger
                     ni.CurrentValue = v
                     If v < Single.MaxValue Then
                         ' Decimals 2 gives the format "0.00".
-                        Dim Format As String = "0." & StrDup(ni.Decimals, "0")
+                        Dim Format As String = "G"
+                        If ni.Decimals >= 0 Then Format = "0." & StrDup(ni.Decimals, "0")
                         s = v.ToString(Format)
                         If Not LastValueByBusID.ContainsKey(BusId) Then
                             LastValueByBusID.Add(BusId, 0)
@@ -1702,6 +1704,7 @@ Module basLogger
                                     Dim nis As clsNodeInfo = NodeInfosByPosID(Mid(ChainID, i + 1, 1))
                                     nif.Baskets = nis.Baskets
                                 Next
+                                NodeInfosByPosID(Right(ChainID, 1)).Baskets = New List(Of Basket)
                             End If
                         Else
                             'this is an oven
@@ -1719,7 +1722,7 @@ Module basLogger
                                         ' until the first reaches MaxBaskets - 1. With MaxBaskets
                                         ' 4 that is index 3.
                                         If ni.Baskets.First.OvenPositionIndex < ni.MaxBaskets - 1 Then
-                                            If basLogSettings.LogSettings.Elements("Include").Elements("Increase_Of_Position_Index_In_Oven").@Value = "1" Then
+                                            If basLogSettings.LogSettings.Root.Elements("Include").Elements("Increase_Of_Position_Index_In_Oven").@Value = "1" Then
                                                 LogEvent("Increasing position index in " & ni.Text & " for " & ni.Baskets.Count & " baskets")
                                             End If
                                             For Each bai As Basket In ni.Baskets
@@ -1786,7 +1789,7 @@ Module basLogger
                             End If
                             t = c & t0
                             If missed Then t = "(" & t & ")"
-                            ri.ReceivedTakesAndPuts.Add(t)
+                            If ri IsNot Nothing Then ri.ReceivedTakesAndPuts.Add(t)
                             ' latestReadCode and BarcodeLabel are used by the first basket and
                             ' then cleared, so any further basket at this position keeps its own
                             ' code and label.
@@ -1853,7 +1856,7 @@ Module basLogger
                             p0.SelectedImageKey = p0.ImageKey
                             t = c & t0
                             If missed Then t = "(" & t & ")"
-                            ri.ReceivedTakesAndPuts.Add(t)
+                            If ri IsNot Nothing Then ri.ReceivedTakesAndPuts.Add(t)
                         Case "F"
                             If np.Baskets.Count > 0 Then
                                 b = np.Baskets.Last
@@ -1896,13 +1899,13 @@ Module basLogger
                             PreviousTakeTime.Item(p0) = nowTicks
                             t = c & t0
                             If missed Then t = "(" & t & ")"
-                            ri.ReceivedTakesAndPuts.Add(t)
+                            If ri IsNot Nothing Then ri.ReceivedTakesAndPuts.Add(t)
                         Case "P", "p"
                             If c = "p" Then Robot = gCleaningLine
                             AssignBaskets(p0, Robot, False, TimeStamp, m)
                             t = c & t0
                             If missed Then t = "(" & t & ")"
-                            ri.ReceivedTakesAndPuts.Add(t)
+                            If ri IsNot Nothing Then ri.ReceivedTakesAndPuts.Add(t)
 
                         Case "B"
                             AssignBaskets(p0, Robot, False, TimeStamp, m)
@@ -2223,7 +2226,10 @@ Module basLogger
                     If Take Then
                         endVisits(ni_s, Target, TimeStamp)
                     Else
+                        Dim held As List(Of Basket) = ni_t.Baskets
+                        ni_t.Baskets = ni_s.Baskets
                         startVisits(ni_t, TimeStamp)
+                        ni_t.Baskets = held
                     End If
                     ni_s.Baskets = New List(Of Basket)
                     Basket = ni_t.Baskets.Item(0)
