@@ -147,8 +147,6 @@ Module basNonStrict
 
         Dim fc As Object
         For Each fc In cc
-            If fc.text = "Open" Then Stop
-
             ' Runs after all gathering, so every listed object, the form included, gets Tag =
             ' Text.
             fc.tag = fc.text
