@@ -37,15 +37,27 @@ Module basPDF
         Dim writer As PdfWriter = PdfWriter.GetInstance(doc, stream)
         ' The document must be open before any element is added.
         doc.Open()
-        Dim htmlReader As TextReader = New StreamReader(source, PublicDictionariesListsObjects.enc)
-        Dim styles As New iTextSharp.text.html.simpleparser.StyleSheet()
-        Dim worker As iTextSharp.text.html.simpleparser.HTMLWorker = New iTextSharp.text.html.simpleparser.HTMLWorker(Nothing)
-        Dim objects As List(Of IElement) = HTMLWorker.ParseToList(htmlReader, styles)
-        For Each element As IElement In objects
-            doc.Add(element)
-            Debug.Print(element.ToString & " = " & element.Type)
-        Next
-        htmlReader.Dispose()
+        Dim htmlReader As TextReader = Nothing
+        Try
+            htmlReader = New StreamReader(source, PublicDictionariesListsObjects.enc)
+            Dim styles As New iTextSharp.text.html.simpleparser.StyleSheet()
+            Dim worker As iTextSharp.text.html.simpleparser.HTMLWorker = New iTextSharp.text.html.simpleparser.HTMLWorker(Nothing)
+            Dim objects As List(Of IElement) = HTMLWorker.ParseToList(htmlReader, styles)
+            For Each element As IElement In objects
+                doc.Add(element)
+                Debug.Print(element.ToString & " = " & element.Type)
+            Next
+        Catch
+            Try
+                doc.Close()
+            Catch
+            End Try
+            doc = Nothing
+            stream.Dispose()
+            Throw
+        Finally
+            If htmlReader IsNot Nothing Then htmlReader.Dispose()
+        End Try
         Try
             ' Close writes out the PDF, so the viewer starts only after it succeeds. If Close
             ' throws, only a message box shows. In both cases the shared doc is reset.
@@ -55,6 +67,7 @@ Module basPDF
             MsgBox(ex.Message)
         Finally
             doc = Nothing
+            stream.Dispose()
         End Try
     End Sub
 
@@ -75,6 +88,9 @@ Module basPDF
 
         Dim pageSize As New iTextSharp.text.Rectangle(mmToPoints(100), mmToPoints(200))
         pageSize = New iTextSharp.text.Rectangle(iTextSharp.text.PageSize.A4)
+        pageSize.BackgroundColor = New BaseColor(255, 240, 240)
+
+        pageSize.BorderColorBottom = New BaseColor(255, 0, 0)
 
         ' The four margins are 20 mm each, about 56.7 points.
         doc = New iTextSharp.text.Document(pageSize, mmToPoints(20), mmToPoints(20), _
@@ -121,11 +137,11 @@ Module basPDF
             bullets.Add(roman)
             bullets.Add("Five")
             ' add list to document
-            .Add(ph)
             .Add(bullets)
             ' hyperlink
             Dim linkFont As Font = FontFactory.GetFont("Arial", 14, Font.UNDERLINE)
-            Dim a As New Anchor("http//www.dralalia.com", linkFont)
+            Dim a As New Anchor("http://www.dralalia.com", linkFont)
+            a.Reference = "http://www.dralalia.com"
 
             .Add(a)
 
@@ -148,9 +164,6 @@ Module basPDF
                 table.AddCell("Cell 3 in row " & rows)
             Next
             .Add(table)
-            pageSize.BackgroundColor = New BaseColor(255, 240, 240, 0)
-
-            pageSize.BorderColorBottom = New BaseColor(255, 0, 0)
             Try
                 .Close()
                 Process.Start(pdf, "")
