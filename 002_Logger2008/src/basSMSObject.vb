@@ -17,6 +17,7 @@ Module basSMSobject
     Public SMSs As New Dictionary(Of XElement, Dictionary(Of String, SMS))             'Key = Phone + normal | multiple alarms
     Public PendingSMS As New List(Of SMS)
     Private CurrentSMS As SMS = Nothing
+    Private ReadOnly SMSlock As New Object
     ''' <summary>
     ''' Runs only while messages wait; the tick stops it once the queue is empty.
     ''' </summary>
@@ -42,6 +43,7 @@ Module basSMSobject
 #Region "Send SMS with timer and thread"
 
     Private Sub SendTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles SMS_SendTimer.Elapsed
+        SyncLock SMSlock
         ' A non-Nothing CurrentSMS means a send is still running, so only one message is sent at a
         ' time.
         If CurrentSMS IsNot Nothing Then Exit Sub
@@ -57,6 +59,7 @@ Module basSMSobject
         Else
             SMS_SendTimer.Stop()
         End If
+        End SyncLock
     End Sub
 
     Private Sub SendOnNewThread()
@@ -70,9 +73,15 @@ Module basSMSobject
             ' suppressed later.
             CurrentSMS.ID = SMSobj.SendMsg(mx.@Phone, me0, "Dralalia Logger")
             CurrentSMS.Sent = gNow()
-            ' Add throws on a duplicate key, so a repeat gets the current time appended.
-            If SMSs(mx).ContainsKey(s.Key) Then s.Key &= gNow.ToString
+            ' Add throws on a duplicate key, so the earlier send moves to a key with the current
+            ' time appended; the plain key, which the filter reads, holds the newest send.
+            SyncLock SMSlock
+            If SMSs(mx).ContainsKey(s.Key) Then
+                SMSs(mx).Add(s.Key & gNow.ToString, SMSs(mx)(s.Key))
+                SMSs(mx).Remove(s.Key)
+            End If
             SMSs(mx).Add(s.Key, s)
+            End SyncLock
         Catch ex As IntelliSMSException
             LogEvent(ex.Message)
         Catch ex As IntelliSMSClientSideException
@@ -89,6 +98,7 @@ Module basSMSobject
         ' Minutes during which an identical message to the same phone is suppressed.
         Dim SMSfilter As Integer = GetInixSetting("Logger", "SMS Filter")
         If Mobiles Is Nothing Then Exit Sub
+        SyncLock SMSlock
         For Each s In Mobiles.Root.Elements("Subscriber")
             If s.@SendTo <> "1" Then Continue For
             ' SMSs(s) must exist before the repeat check and the send thread index it.
@@ -115,6 +125,7 @@ Module basSMSobject
                 End If
             Next
         Next
+        End SyncLock
     End Sub
 
     Private Function AnalyzeDataAndGetMessage(ByVal ni As clsNodeInfo, ByVal sx As XElement, ByVal value As Double, ByVal at As dralaliaAlarmStatus, ByRef key As String) As String
@@ -217,9 +228,13 @@ Module basSMSobject
                 Return False
             End If
             SMSaccountStream = fso.OpenTextFile(filepath)
-            If Not SMSaccountStream.AtEndOfStream Then
-                Dim ln As String = SMSaccountStream.ReadAll
+            Dim ln As String = ""
+            Try
+                If Not SMSaccountStream.AtEndOfStream Then ln = SMSaccountStream.ReadAll
+            Finally
                 SMSaccountStream.Close()
+            End Try
+            If ln <> "" Then
                 ln = ln.Trim
                 ln = Encrypt(ln, True)
                 ' Only 6 to 16 characters are accepted; otherwise no SMS object is created.
@@ -233,11 +248,13 @@ Module basSMSobject
                     Try
                         r = SMSobj.GetBalance
                     Catch ex As Exception
-
+                        LogEvent(ex.Message)
                     End Try
+                    result = (r <> -12345)
                     If r = -12345 Then
                         SMSobj = Nothing
                         os = gTR("Could not create SMS object.") & vbCrLf & gTR("Check your credentials.") & vbCrLf & filepath
+                        MsgBox(os, MsgBoxStyle.Exclamation, MyMsg)
                     ElseIf r < 50 Then
                         os = gTR("Messages remaining in your account:") & " " & r & vbCrLf & gTR("Contact Dralalia to buy more credits.")
                         MsgBox(os, MsgBoxStyle.Information, MyMsg)
