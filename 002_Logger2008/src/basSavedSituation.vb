@@ -33,6 +33,8 @@ Friend Module basSavedSituation
         For Each item As ManagementBaseObject In collection
             Debug.Print(item.ToString())
         Next
+        collection.Dispose()
+        searcher.Dispose()
 
     End Sub
 
@@ -351,7 +353,7 @@ Friend Module basSavedSituation
                         VisitValuesString = myVisitValuesElement.@Values
                         ValuesArray = Split(VisitValuesString, " ")
                         For Each myVisitValue In ValuesArray
-                            myVisit.VisitValues(myVisitIndex).Add(Val(myVisitValue))
+                            If myVisitValue.Length > 0 Then myVisit.VisitValues(myVisitIndex).Add(Val(myVisitValue))
                         Next
                     Next
                 Next
