@@ -326,16 +326,16 @@ Module basSettings
             ' PopulateInixFileValues, which calls GetInixSetting and so re-enters this sub; with
             ' the flag cleared, that nested call does not start the move a second time.
             PopulateSettingsRecordset = False
-            ReadInixFile()
+            If ReadInixFile() Is Nothing AndAlso fso.FileExists(IniFilePath) Then b = False
             For Each sett In Settings.Values
                 If Not AddSettingToTable(sett) Then
                     b = False
                 End If
             Next
             Try
-                ' The inix-file is deleted whether or not every setting was copied; a failed copy
-                ' is only logged.
-                fso.DeleteFile(IniFilePath)
+                ' The inix-file is deleted only when it was read and every setting was copied; a
+                ' failed copy is logged and the file is kept.
+                If b Then fso.DeleteFile(IniFilePath)
             Catch ex
             End Try
 
@@ -403,6 +403,7 @@ Module basSettings
 
         Catch ex As Exception
             'Problem of conversion Booleantypes Access-SQL
+            AddSettingToTable = False
             If Not gExec Then
                 MsgBox(ex.Message)
             End If
@@ -420,8 +421,10 @@ Module basSettings
         If IniDoc Is Nothing Then
             CreateSettingsDictionary()
             Try
+                IniDoc = New XmlDocument
                 IniDoc.Load(path)
             Catch ex As Exception
+                IniDoc = Nothing
             End Try
             PopulateInixFileValues()
         End If
