@@ -31,6 +31,7 @@ Module basTranslator
                      myList.Add(CStr(rs.Fields("Language").Value))
             rs.MoveNext()
         Loop
+        rs.Close()
         Return myList
     End Function
 
