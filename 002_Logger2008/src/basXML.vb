@@ -205,7 +205,7 @@ Module basXML
         m = New clsMaintenance
 
         m.ResetCriteria()
-        ' The maintenance is added with save = True, so the file is written before PositionsString
+        ' The maintenance is added with save = True, and is saved again once PositionsString
         ' is filled in.
         m.Checked(1) = True
 
@@ -248,6 +248,8 @@ Module basXML
             Dim posStr As String = ni.GetCompactEnumerationString(positionIndexes)
             niChild.PositionsString = posStr
             m.PositionsString = posStr
+            m.SaveMaintenance()
+            gDoc.Save(CurrentPath)
         End If
     End Function
     Friend Sub RemoveMaintenance(ByVal n As TreeNode)
@@ -722,6 +724,8 @@ Module basXML
                     ' With no wires selected, the Logic_Wires node is removed and its children are
                     ' never visited.
                     If LoadLogicWires.Count = 0 Then ' not to be shown
+                        Call PublicDictionariesListsObjects.NodesByXml.Remove(xe)
+                        Call PublicDictionariesListsObjects.XmlByNode.Remove(n)
                         n.Remove()
                         Exit Sub
                     End If
