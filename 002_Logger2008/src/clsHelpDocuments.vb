@@ -242,10 +242,9 @@ Public Class clsHelpDocuments
         addIMG("Query Example.gif")
 
         addPara("The produced SQL string looks like this:")
-        doc.AppendLine("<p><span style='font-family:Courier New;color:navy'></p>")
         s = "SELECT Baskets.*, Baskets.Barcode FROM ((Operators INNER JOIN [Session] ON Operators.Operator = Session.OperatorOpening) INNER JOIN Baskets ON Session.Counter = Baskets.SessionID) INNER JOIN Visits ON Baskets.Counter = Visits.BasketID WHERE Baskets.Barcode Like '????###AB';"
         ' The SQL is written untranslated.
-        addPara(s, "Line", , False)
+        addPara("<span style='font-family:Courier New;color:navy'>" & s & "</span>", "Line", , False)
 
         SaveHtmlFile("DataBases")
     End Sub
@@ -1103,7 +1102,7 @@ Public Class clsHelpDocuments
         doc.AppendLine("<html><head>")
         doc.AppendLine("<title>" & gTR("Title") & "</title>")
         doc.AppendLine("<link rel = 'stylesheet' type = 'text/css' href = 'styles.css' />")
-        doc.AppendLine("<meta name='description' content='text/html; charset=utf-8'/>")
+        doc.AppendLine("<meta http-equiv='Content-Type' content='text/html; charset=utf-8'/>")
         doc.AppendLine("</head>")
         doc.AppendLine("<body>")
         doc.AppendLine("<table width ='100%' border='0'><tr><td><span class='Title'>" & gTR(Title) & "</span>")
@@ -1128,7 +1127,7 @@ Public Class clsHelpDocuments
     End Sub
 
     Private Sub addSupervisorText()
-        addPara({"This action requires supervisor password, if enforced in Settings", getHREF("Supervisor.htm", "Supervisor")}, "Warning")
+        addPara({"This action requires supervisor password, if enforced in Settings", getHREF("Setting_Supervisor.htm", "Supervisor")}, "Warning")
     End Sub
 
     ''' <summary>
@@ -1172,17 +1171,14 @@ Public Class clsHelpDocuments
 
     ''' <summary>
     ''' Closes the body and writes the page to Help\&lt;language&gt;\&lt;name&gt;.htm, overwriting
-    ''' any earlier copy. It then generates the pages queued while building it. OpenTextFile does
-    ''' not create folders, so the language folder must already exist.
+    ''' any earlier copy. It then generates the pages queued while building it. The language folder
+    ''' is not created here, so it must already exist.
     ''' </summary>
     Private Sub SaveHtmlFile(ByVal name As String)
         EndTags()
-        Dim f As Scripting.TextStream
         Dim p As String
         p = gAppPath & "\Help\" & CurrentLanguage & "\" & name & ".htm"
-        f = fso.OpenTextFile(p, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
-        f.Write(doc.ToString)
-        f.Close()
+        IO.File.WriteAllText(p, doc.ToString, System.Text.Encoding.UTF8)
         ' Pages that were missing when linked are built only now, after this page is written. A
         ' page that links back finds this file on disk and does not queue it again. Each call
         ' resets doc and PendingDocs in AddHeader, so this page's output must be complete before
@@ -1431,11 +1427,7 @@ Public Class clsHelpDocuments
             If Not fso.FileExists(gAppPath & "\Help\" & CurrentLanguage & "\" & ref) Then
                 b = fso.GetBaseName(ref)
                 ' "Exit" is a reserved word, so its page method is declared [Exit]; the queued
-                ' name is bracketed the same way.
-                If InStr("Exit", b) > 0 Then
-                    b = "[" & b & "]"
-                End If
-
+                ' name stays plain, since late binding finds the method by its plain name.
                 PendingDocs.Add(b)
             End If
         End If
