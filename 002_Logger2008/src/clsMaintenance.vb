@@ -126,7 +126,8 @@ Class clsMaintenance
                     ' which only accepts a point.
                     .SetAttribute("HourReset", Replace(Reset.ToOADate.ToString, ",", "."))
                     .SetAttribute("BasketsDone", Basketshandled.ToString)
-                    .SetAttribute("OperationHours", Replace(AccOperationHours.ToString, ",", "."))
+                    .SetAttribute("AccOperation", Replace(AccOperationHours.ToString, ",", "."))
+                    .SetAttribute("CalendarDate", CalendarDateDef.ToOADate.ToString)
 
                     s = CurrentPath()
                     ' The status is recomputed from the cleared counters before saving, so a
@@ -139,7 +140,8 @@ Class clsMaintenance
         End If
 
 errhnd:
-    If gExec Then Exit Sub
+    If gExec OrElse Err.Number <= 0 Then Exit Sub
+    MsgBox(Err.Description)
 
     End Sub
 
@@ -342,7 +344,7 @@ errhnd:
             s = xn.GetAttribute("BasketsDone")
             If s.Length > 0 Then Basketshandled = Val(s)
             s = Replace(xn.GetAttribute("OperationTime"), ",", ".")
-            If s.Length > 0 Then OperationTimeDef = s
+            If Not s Is Nothing Then If s.Length > 0 Then OperationTimeDef = s
             s = Replace(xn.GetAttribute("AccOperation"), ",", ".")
             If Not s Is Nothing Then If s.Length > 0 Then AccOperationHours = Val(s)
 
@@ -356,10 +358,10 @@ errhnd:
             If s.Length > 0 Then GeneratesAlarm = True
 
             s = Replace(xn.GetAttribute("Periodicity"), ",", ".")
-            If s.Length > 0 Then PeriodicityDef = Val(s)
+            If Not s Is Nothing Then If s.Length > 0 Then PeriodicityDef = Val(s)
 
             s = Replace(xn.GetAttribute("HourReset"), ",", ".")
-            If s.Length > 0 Then Reset = CDate(Date.FromOADate(Val(s)))
+            If Not s Is Nothing Then If s.Length > 0 Then Reset = CDate(Date.FromOADate(Val(s)))
             s = xn.GetAttribute("POSITIONS")
             If s.Length > 0 Then PositionsString = s
             s = xn.GetAttribute("DralaliaBusId")
