@@ -207,7 +207,7 @@ Public Class clsNodeInfo
   End Property
 
   Friend Sub DefineOvenCells()
-    Dim ts As Scripting.TextStream
+    Dim ts As Scripting.TextStream = Nothing
 
     ' Any exception while reading is swallowed, leaving Cells as far as it got.
     Try
@@ -261,7 +261,7 @@ Public Class clsNodeInfo
         ts.Close()
       End If
     Catch ex As Exception
-
+      If ts IsNot Nothing Then ts.Close()
     End Try
   End Sub
 
@@ -508,6 +508,7 @@ Public Class clsNodeInfo
       iCount = iCount + 1
       If Len(p) = 0 Then
         p = i.ToString
+        iI1 = -1
       Else
         If i = iI2 + 1 Then
           iI1 = i
@@ -519,7 +520,7 @@ Public Class clsNodeInfo
           iI1 = 0
         End If
       End If
-      If iCount = LL.Count And iCount > 0 Then
+      If iCount = ll2.Count And iCount > 0 Then
         If i = (iI2 + 1) Then
           p = p & "-" & i.ToString
         End If
@@ -546,13 +547,14 @@ Public Class clsNodeInfo
     three = 0
     four = 0
     five = 0
-    Dim ix As Double = 1
+    Dim ix As Double = N
     For Each real As Double In Me.LastFiveValues
       one += ix
       two += real
       three += (ix * real)
       four += ix ^ 2
       five += real ^ 2
+      ix -= 1
     Next
 
     Dim denominator As Double = N * four - one ^ 2
