@@ -41,7 +41,7 @@ Public Class clsSubscription
     End Sub
     ''' <summary>
     ''' Example: address 5, bus id 300 gives "5 - 300". As a logic wire with output 2 and Digital
-    ''' True it gives "5 - 3002-1", because CInt(True) is -1. Robot, Liftout, LCI and PC use the
+    ''' True it gives "5 - 300-2-1", because CInt(True) is -1. Robot, Liftout, LCI and PC use the
     ''' address alone. No node gives "".
     ''' </summary>
     Friend Shared Function MakeKey(ByVal ni As clsNodeInfo) As String
@@ -53,7 +53,7 @@ Public Class clsSubscription
                 Case Else
                     n = n & " - " & CStr(ni.DralaliaBusId)
                     If ni.LogicWire Then
-                        n = n & CStr(ni.Output) & "-" & CStr(Math.Abs(CInt(ni.Digital)))
+                        n = n & "-" & CStr(ni.Output) & "-" & CStr(Math.Abs(CInt(ni.Digital)))
                     End If
             End Select
         End If
