@@ -118,6 +118,7 @@ Public Class frmAlarms
                     itm.SubItems.Add(tspDur)
                     rst.MoveNext()
                 Loop
+                rst.Close()
             End If
 
         End With
@@ -161,7 +162,10 @@ Public Class frmAlarms
             ' The timestamp columns are sized from the measured text of the current time plus 10%.
             ' For example, 150 px gives Dd = 165, and at a width of 932 the description gets 932 -
             ' 660 - 20 = 252.
-            Dim Dd As Integer = 1.1 * lstBox.CreateGraphics.MeasureString(gNow.ToString, lstBox.Font).Width
+            Dim Dd As Integer
+            Using g As Graphics = lstBox.CreateGraphics
+                Dd = 1.1 * g.MeasureString(gNow.ToString, lstBox.Font).Width
+            End Using
             Dim rest As Integer = .ClientSize.Width - (4 * (Dd))
             .Columns(0).Width = Dd + 20
             .Columns(1).Width = Dd
@@ -174,7 +178,7 @@ Public Class frmAlarms
     Private Sub frmAlarms_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' The columns exist only after LoadAlarms has run, and Resize can fire before Load.
         If Me.Visible Then ResizeListBox()
-        cmdMaintenanceDone.Left = Me.Width
+        cmdMaintenanceDone.Left = Me.ClientSize.Width - cmdMaintenanceDone.Width
     End Sub
 
     Private Sub tmrRefresh_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrRefresh.Tick
