@@ -57,7 +57,9 @@ Public Class frmBarcodes
     ' Slider values 1 to 9 give 12 to 60 points. The default of 5 gives 36, the size set in the
     ' designer.
     Dim f As New Font(lstCodes.Font.FontFamily, (trkFont.Value * 6) + 6)
+    Dim oldFont = lstCodes.Font
     lstCodes.Font = f
+    oldFont.Dispose()
   End Sub
   Private Sub enableTransferConveyor()
     Dim s = gAppPath & "\bypass.txt"
