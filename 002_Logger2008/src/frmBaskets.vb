@@ -123,7 +123,7 @@ Public Partial Class frmBaskets
                         ' Cuts the fractional seconds at the last dot, e.g. "02:15:30.1234567"
                         ' becomes "02:15:30".
                         Dim dot As Integer = InStrRev(str, ".")
-                        If dot > 0 Then str = Microsoft.VisualBasic.Left(str, dot - 1)
+                        If dot > InStrRev(str, ":") Then str = Microsoft.VisualBasic.Left(str, dot - 1)
                     End If
                     A &= str & "] "
                     str = r.Fields("OperatorOpening").Value.ToString
@@ -140,6 +140,7 @@ Public Partial Class frmBaskets
                     r.MoveNext()
                 End Try
             Loop
+            r.Close()
             ' Selecting the first session raises SelectedIndexChanged, which positions rSessions
             ' on it; its Search call exits while Loaded is still False.
             If .Items.Count > 0 Then .SelectedIndex = 0
@@ -166,6 +167,7 @@ Public Partial Class frmBaskets
                 r.MoveNext()
             Loop
         End With
+        r.Close()
     End Sub
 
     Private Sub LoadSequences()
@@ -348,6 +350,7 @@ Public Partial Class frmBaskets
 
         Dim Sim As String
         Try
+            If r IsNot Nothing Then r.Close() : r = Nothing
             r = gDB.OpenRecordset(SQL & " ORDER By Baskets.Counter", RecordsetTypeEnum.dbOpenDynaset)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Could not open recordset")
