@@ -106,12 +106,12 @@ Public Class frmCells
             Dim bg As Color = Color.White
 
             Dim itemcount As Integer = 0
-            ' Cells 0 to 65. Cells 0 and 65 are listed even without a description, and any cell
-            ' with an empty PosId is never listed.
+            ' Cells 0 to 65. Cells 0 and 65 are listed even without a description, and a cell
+            ' with an empty PosId is listed only when EmptyCheck (Show All Cells) is checked.
             For i As Byte = 0 To 65
                 Dim cdi As Cell = ri.CellDescriptions(i)
-                If (cdi.Description.Length > 0 OrElse EmptyCheck.Checked OrElse i = 0 OrElse i = 65) AndAlso _
-                    (cdi.PosId.Length > 0) Then
+                If (cdi.Description.Length > 0 OrElse i = 0 OrElse i = 65) AndAlso _
+                    (cdi.PosId.Length > 0) OrElse EmptyCheck.Checked Then
                     itemcount += 1
                     ' Stripes count only the rows shown in this group, so the first visible row is
                     ' always LightCyan.
@@ -199,7 +199,7 @@ Public Class frmCells
             ' input is empty.
             Do
                 OldText = lvs.Text
-                If OldText.Length = 0 Then OldText = DefaultPosIDForCellIndex(i, ri)
+                If OldText.Length = 0 AndAlso i > 0 Then OldText = DefaultPosIDForCellIndex(i, ri)
                 Dim NewText As String = InputBox(promptText, msg, OldText)
                 ' InputBox returns an empty string both on Cancel and when the box is cleared.
                 If NewText.Length = 0 Then Exit Do ' cancelled
@@ -284,7 +284,7 @@ Public Class frmCells
         spRemainder = Mid(sp, InStrRev(sp, Strings.Right(spLastPart, 1)) + 1)
         If cellIndex > spLastPart.Length Then
             If cellIndex > (spLastPart & spRemainder).Length Then
-                Return Mid(spFirstPart, cellIndex - (spLastPart & spRemainder).Length - 1, 1)
+                Return Mid(spFirstPart, cellIndex - (spLastPart & spRemainder).Length, 1)
             Else
                 Return Mid(spLastPart & spRemainder, cellIndex, 1)
             End If
