@@ -447,13 +447,13 @@ Class Visit
 
     Function DurationString() As String
 
-        ' For example, 1 h 5 min 3 s gives "1:05:03" and 4 min 7 s gives "04:07". Whole days are
-        ' not shown, because Hours runs only from 0 to 23.
+        ' For example, 1 h 5 min 3 s gives "1:05:03", 25 h 5 min gives "25:05:00" and 4 min 7 s
+        ' gives "04:07".
         With Duration()
             Dim s1 As String = .Minutes.ToString("00") & ":" & .Seconds.ToString("00")
             DurationString = s1
-            If .Hours > 0 Then
-                DurationString = .Hours.ToString & ":" & DurationString
+            If .TotalHours >= 1 Then
+                DurationString = Math.Floor(.TotalHours).ToString & ":" & DurationString
             End If
         End With
 

@@ -115,8 +115,7 @@ Public Class frmCurrent
             If ts.TotalHours > 0 Then
                 Dim h As Double = Math.Floor(ts.TotalHours)
                 t = h.ToString("00") & ":"
-            End If
-            If ts.Hours > 0 Then
+            ElseIf ts.Hours > 0 Then
                 Dim h As Integer = ts.Hours
                 t = h.ToString("00") & ":"
             End If
