@@ -715,7 +715,7 @@ NextRecord:
 
             c1 = c2 + 1
 
-            While True
+            While c1 < LL.Count
                 sum += LL(c1).Value
                 counter += 1
                 c1 += 1
@@ -767,7 +767,10 @@ NextRecord:
 
         r = gDB.OpenRecordset(SQL, dao.RecordsetTypeEnum.dbOpenDynaset)
 
-        If r.RecordCount = 0 Then Exit Sub
+        If r.RecordCount = 0 Then
+            r.Close()
+            Exit Sub
+        End If
 
         While Not r.EOF
             Dim t1, t2, dd As Double
@@ -801,6 +804,7 @@ NextRecord:
             pane.GraphObjList.Add(box)
             r.MoveNext()
         End While
+        r.Close()
     End Sub
     ''' <summary>
     ''' Debug only: prints colors until a name repeats, which shows how many distinct colors the
@@ -891,6 +895,7 @@ NextRecord:
                 r = gDB.OpenRecordset(q, dao.RecordsetTypeEnum.dbOpenDynaset)
                 Exit Do
             Catch ex As Exception
+                If Not q.Contains("SetPoint") Then Throw
                 q = "SELECT * FROM Instruments WHERE InstrumentID=" & CStr(ni.ID) & " " & Period & " ORDER BY Time;"
             End Try
         Loop
@@ -912,8 +917,6 @@ NextRecord:
                 r.MoveNext()
             End While
 
-            Tot += r.RecordCount
-
             lc = pp.AddCurve(gTR("Set Point") & " " & ni.Text, PPazz, c, SymbolType.VDash)
             ' A forward step holds each set point until the next one, whatever the instrument's
             ' Digital setting.
@@ -927,6 +930,7 @@ NextRecord:
             Tip.SetToolTip(LabelValues, gTR("(Including set points)"))
 
         End If
+        r.Close()
     End Sub
 
     Private Sub CreateCurves_Scales_Symbols_Colors()
@@ -1066,6 +1070,7 @@ NextRecord:
             If r.RecordCount <> 0 Then Exit Do
 
             If Not FirstPass Then Exit Do
+            r.Close()
             r = gDB.OpenRecordset(SQL, dao.RecordsetTypeEnum.dbOpenDynaset)
             If r.RecordCount <= 0 Then Exit Do
             r.MoveLast()
@@ -1076,6 +1081,7 @@ NextRecord:
             ' Clearing FirstPass here limits the jump to one retry, so an instrument without any
             ' rows cannot loop.
             FirstPass = False
+            r.Close()
 
         Loop
 
@@ -1103,14 +1109,20 @@ NextRecord:
 
         For Each ni As clsNodeInfo In ii
             r = ReadTheDatabase(ni)
-            If r.RecordCount <= 0 Then GoTo NextInstrument
+            If r.RecordCount <= 0 Then
+                r.Close()
+                GoTo NextInstrument
+            End If
 
             LoopThrough_EachInstrument = True
             FirstPass = False
 
             'Allow the user to press the stop button
             Application.DoEvents()
-            If Not ButtonStop.Visible Then Exit For
+            If Not ButtonStop.Visible Then
+                r.Close()
+                Exit For
+            End If
 
             'See if (and if so by how much), we should skip every so record
             r.MoveLast()
@@ -1123,6 +1135,7 @@ NextRecord:
             If Not CheckBoxFilter.Checked Then Include = 1
 
             LL = KeyValuePairListFromRecordset(r)
+            r.Close()
             If CheckBoxTrim.Checked Then TrimValuesFromList(LL, CInt(Val(ComboBoxTrim.Text)))
 
             If CheckBoxInt.Checked Then IntegrateValues(LL)
@@ -1221,6 +1234,7 @@ NextInstrument:
         ' draw finishes.
         If DoNotInterrupt Then Exit Sub
         DoNotInterrupt = True
+        Try
 
         Me.Cursor = Cursors.WaitCursor
         ' ButtonStop being visible means a draw is running. The loops stop as soon as
@@ -1250,12 +1264,14 @@ NextInstrument:
 
         End If
 
+        Finally
         Progress.Value = 100
         TimerHideProgress.Enabled = True
 
         ButtonStop.Visible = False
         Me.Cursor = Cursors.Default
         DoNotInterrupt = False
+        End Try
 
     End Sub
     Private Sub mnuSymbols_Click(sender As Object, e As EventArgs) Handles mnuSymbols.Click
@@ -1419,10 +1435,10 @@ NextInstrument:
         Dim t As String
 
         ' Val and the scale boxes use a period as the decimal sign. For example, "1,5" becomes
-        ' "1.5" and ".5" becomes "0.5". A lone "." is allowed so a number can be typed from its
-        ' decimal point, and any other non-numeric text clears the box.
+        ' "1.5" and ".5" becomes "0.5". A lone "." or "-" is allowed so a number can be typed from
+        ' its decimal point or sign, and any other non-numeric text clears the box.
         t = Replace(s, ",", ".")
-        If t <> "." Then
+        If t <> "." AndAlso t <> "-" Then
             If Not IsNumeric(t) Then t = ""
         End If
         If t Like ".#*" Then t = "0" & t
@@ -1471,6 +1487,7 @@ NextInstrument:
             ' TristateFalse writes it as ASCII.
             f = fso.OpenTextFile(DefaultFileName, IOMode.ForWriting, True, Tristate.TristateFalse)
             f.Write(sb.ToString)
+            f.Close()
             Process.Start(DefaultFileName)
 
         Catch ex As Exception
