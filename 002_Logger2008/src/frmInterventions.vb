@@ -5,6 +5,7 @@ Public Class frmInterventions
   Private r As Recordset
 
   Private Sub Baskets_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    If r IsNot Nothing Then r.Close() : r = Nothing
     basGlobal.SaveColumnOrderAndWidth(lstBox, Me)
     basGlobal.SavePosition(Me)
     MyBase.Dispose()
@@ -99,6 +100,7 @@ Public Class frmInterventions
         r.MoveNext()
       End While
     End With
+    r.Close()
   End Sub
 
   Private Sub LoadTypes()
@@ -138,7 +140,7 @@ Public Class frmInterventions
     Dim t As String = c.Tag.ToString
     Dim type As String = "String"
     Select Case t
-      Case "Entered", "Exited", "Time in Line"
+      Case "Entered", "Exited", "Time in Line", "Date"
         type = "Date"
       Case "N°", "ID", "Code"
         type = "Numeric"
@@ -212,6 +214,7 @@ Public Class frmInterventions
     If s.Length > 0 Then sql &= s & ")"
 
     If OnlyGetSQL Then Exit Sub
+    If r IsNot Nothing Then r.Close() : r = Nothing
     Try
       r = gDB.OpenRecordset(sql & " ORDER By Interventions.Counter", RecordsetTypeEnum.dbOpenDynaset)
     Catch ex As Exception
