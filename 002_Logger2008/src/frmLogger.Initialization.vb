@@ -109,7 +109,11 @@ Partial Public Class frmLogger
             LatestRecent = Mid(Recent(0).Text, 3).Trim
             ' The help project is skipped in favour of the next recent entry.
             If fso.GetFileName(LatestRecent).ToLower = "help.cmgx" Then
-                LatestRecent = Mid(Recent(1).Text, 3).Trim
+                If Recent.Count > 1 Then
+                    LatestRecent = Mid(Recent(1).Text, 3).Trim
+                Else
+                    LatestRecent = ""
+                End If
             End If
         Else
             ' With no recent files the example installation in the application folder is offered.
@@ -323,6 +327,7 @@ Partial Public Class frmLogger
         If SimulationOnGoing AndAlso gExec Then
             e.Cancel = True
             CloseSimulatorMessage()
+            Exit Sub
         End If
         SaveBackupDatabase()
 
@@ -519,7 +524,7 @@ Partial Public Class frmLogger
 
         rs = Nothing
 
-        Cursor.Current = Cursors.WaitCursor
+        Cursor.Current = Cursors.Default
         Me.txtBox.Text = ""
 
     End Function

@@ -21,6 +21,12 @@ Public Class FileJobsTests
             Assert.Equal("1. " & Cmgx, Recent.Text)
             Recent.PerformClick()
             Assert.NotNull(TempAppPath.Node(frm.tvwBox.Nodes, "Tank 1"))
+            ' A list that holds only the help project offers nothing to open.
+            Dim Help As String = IO.Path.Combine(app.Folder, "Help.cmgx")
+            IO.File.WriteAllText(Help, "")
+            IO.File.WriteAllText(IO.Path.Combine(app.Folder, "Openedcmgx.txt"), Help & vbCrLf)
+            TempAppPath.Run(frm, "LoadRecent")
+            Assert.Equal("", frm.LatestRecent())
         End Using
     End Sub
 
