@@ -131,7 +131,7 @@ Partial Public Class frmLogger
     End Sub
 
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Click
-        CloseFile()
+        If Not CloseFile(True) Then Exit Sub
         End
     End Sub
 
@@ -237,7 +237,7 @@ Partial Public Class frmLogger
 
         ' The file is created empty so the read below does not fail.
         If Not fso.FileExists(recentFile) Then
-            fso.OpenTextFile(recentFile, Scripting.IOMode.ForWriting, True).Write("")
+            fso.OpenTextFile(recentFile, Scripting.IOMode.ForWriting, True).Close()
         End If
 
         ' Old recent items are removed before rebuilding, otherwise each reload would duplicate
@@ -319,16 +319,20 @@ Partial Public Class frmLogger
         Dim recentFile As String = gAppPath & "\" & "Openedcmgx.txt"
 
         If Not fso.FileExists(recentFile) Then
-            fso.OpenTextFile(recentFile, Scripting.IOMode.ForWriting, True).Write("")
+            fso.OpenTextFile(recentFile, Scripting.IOMode.ForWriting, True).Close()
         End If
         RemoveFromRecent(Path)
         Dim s As String = ""
-        If Not fso.OpenTextFile(recentFile, Scripting.IOMode.ForReading, , Scripting.Tristate.TristateFalse).AtEndOfLine Then
-            s = fso.OpenTextFile(recentFile, Scripting.IOMode.ForReading, , Scripting.Tristate.TristateFalse).ReadAll()
+        Dim ts As Scripting.TextStream = fso.OpenTextFile(recentFile, Scripting.IOMode.ForReading, , Scripting.Tristate.TristateFalse)
+        If Not ts.AtEndOfStream Then
+            s = ts.ReadAll()
         End If
+        ts.Close()
         ' Newest entry first. RemoveFromRecent above has already dropped older copies of the path.
         s = Path & vbNewLine & s
-        fso.OpenTextFile(recentFile, Scripting.IOMode.ForWriting, False).Write(s)
+        ts = fso.OpenTextFile(recentFile, Scripting.IOMode.ForWriting, False)
+        ts.Write(s)
+        ts.Close()
         LoadRecent()
     End Sub
 
@@ -338,11 +342,13 @@ Partial Public Class frmLogger
         Dim fi As Scripting.TextStream
         Dim n As Integer
         If Not fso.FileExists(recentFile) Then
-            fso.OpenTextFile(recentFile, Scripting.IOMode.ForWriting, True).Write("")
+            fso.OpenTextFile(recentFile, Scripting.IOMode.ForWriting, True).Close()
         End If
         ' An empty file is left untouched.
-        If Not fso.OpenTextFile(recentFile, Scripting.IOMode.ForReading, , Scripting.Tristate.TristateFalse).AtEndOfStream Then
-            s = fso.OpenTextFile(recentFile, Scripting.IOMode.ForReading, , Scripting.Tristate.TristateFalse).ReadAll()
+        fi = fso.OpenTextFile(recentFile, Scripting.IOMode.ForReading, , Scripting.Tristate.TristateFalse)
+        If Not fi.AtEndOfStream Then
+            s = fi.ReadAll()
+            fi.Close()
             Do
                 ' Matching ignores case and includes the trailing line break, and the cut removes
                 ' Path.Length + 2 characters; for "C:\a.cmgx" that is 9 + 2 = 11. The loop
@@ -353,6 +359,8 @@ Partial Public Class frmLogger
             Loop
             fi = fso.GetFile(recentFile).OpenAsTextStream(Scripting.IOMode.ForWriting, Scripting.Tristate.TristateFalse)
             fi.Write(s)
+            fi.Close()
+        Else
             fi.Close()
         End If
     End Sub
@@ -427,7 +435,7 @@ Partial Public Class frmLogger
             Catch ex As Exception
             End Try
         End If
-        cmdInstruments.Enabled = Not excludeAll
+        cmdInstruments.Enabled = mnuInstruments.Enabled AndAlso Not excludeAll
         mnuInstruments.Enabled = cmdInstruments.Enabled
         SMSmenu.Enabled = TreeLoaded
         NodePropertiesMenu.Enabled = TreeLoaded
