@@ -40,9 +40,12 @@ Partial Public Class frmLogger
         TreatMessagesBusy = False
         ' A lost transmission, detected after the drain, stops the logger from this timer.
         If TransMissionOngoing = False Then
-            Call StopLogger()
-            LogEvent("Logger was stoped due to disconnection from the DaltaNor Device")
-            Call LoggerStoppedDueToDisconnection()
+            If StopLogger() Then
+                LogEvent("Logger was stoped due to disconnection from the DaltaNor Device")
+                Call LoggerStoppedDueToDisconnection()
+            Else
+                Call PauseLogger()
+            End If
         End If
     End Sub
 
