@@ -189,13 +189,14 @@ Partial Public Class frmLogger
                     If Not n.Checked Then
                         ' The parent stays checked while at least one sibling wire is still
                         ' checked, and is cleared only when none is.
+                        Dim AnyChecked As Boolean = False
                         For Each c In n.Parent.Nodes
                             If c.Checked Then
-                                n.Parent.Checked = True
-                                Exit Sub
+                                AnyChecked = True
+                                Exit For
                             End If
                         Next
-                        n.Parent.Checked = False
+                        n.Parent.Checked = AnyChecked
                     End If
                 End If
             End If
