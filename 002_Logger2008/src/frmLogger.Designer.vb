@@ -865,7 +865,8 @@ Partial Class frmLogger
         '
         Me.InterventionsMenu.Image = CType(resources.GetObject("InterventionsMenu.Image"), System.Drawing.Image)
         Me.InterventionsMenu.Name = "InterventionsMenu"
-        Me.InterventionsMenu.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.R), System.Windows.Forms.Keys)
+        Me.InterventionsMenu.ShortcutKeys = CType(((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Shift) _
+                    Or System.Windows.Forms.Keys.R), System.Windows.Forms.Keys)
         Me.InterventionsMenu.Size = New System.Drawing.Size(235, 22)
         Me.InterventionsMenu.Text = "Interventions"
         '
