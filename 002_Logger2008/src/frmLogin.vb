@@ -99,7 +99,7 @@ Public Class frmLogin
                         ToggleChangePassword()
                     End If
                 End If
-                If pw.ToLower = "password" Then
+                If pw.ToLower = "password" AndAlso Not ForceChangePassword Then
                     ForceChangePassword = True
                     ToggleChangePassword()
                 End If
@@ -132,6 +132,9 @@ Public Class frmLogin
         SavePosition(Me)
         Me.Dispose()
 
+    End Sub
+    Private Sub frmLogin_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        r.Close()
     End Sub
     Private Sub frmLogin_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If ForceChangePassword Then e.Cancel = txtNew.Visible

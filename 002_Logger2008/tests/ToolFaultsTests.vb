@@ -50,6 +50,9 @@ Public Class ToolFaultsTests
                            o.cmdClose.PerformClick()
                        End Sub))
             frm.mnuOperators.PerformClick()
+            ' The supervisor's password has also expired, which asks for the change as well.
+            Dim s As DAO.Recordset = gDB.OpenRecordset("SELECT * FROM Operators WHERE [Login Name] = 'Supervisor'", DAO.RecordsetTypeEnum.dbOpenDynaset)
+            s.Edit() : s.Fields("[Pass Valid days]").Value = 30 : s.Fields("PasswordChanged").Value = #1/1/2020# : s.Update()
             For Each Name As String In {"Supervisor", "Anna", "Bert"}
                 app.Answer(New Action(Of Form)(Sub(f)
                                Dim l As frmLogin = CType(f, frmLogin)
