@@ -81,8 +81,8 @@ Public Class frmMaintenance
         End With
         With TimeCombo.Items
             .Clear()
-            ' There are 25 entries, 00:00 to 24:00, so the selected index equals the hour.
-            For ix As Integer = 0 To 24
+            ' There are 24 entries, 00:00 to 23:00, so the selected index equals the hour.
+            For ix As Integer = 0 To 23
                 .Add(ix.ToString("00") & ":00")
             Next
             TimeCombo.SelectedIndex = 0
