@@ -220,10 +220,9 @@ Public Class frmMaintenances
                     ED = New DateTime(ED.Year, ED.Month, ED.Day)
                     ' PeriodicityDef packs weeks, weekday and time of day into one number of days.
                     ' For 14.25: 14 \ 7 gives "Every two weeks", 1 + 14 Mod 7 gives weekday 1, and
-                    ' the 0.25-day fraction gives "06:00". CLng and CInt round to the nearest
-                    ' whole number, so a fraction of 0.5 or more moves the week count and weekday
-                    ' up.
-                    Dim WeekCount As Long = CLng(M.PeriodicityDef) \ 7
+                    ' the 0.25-day fraction gives "06:00". The fraction is truncated before the
+                    ' week count and weekday are taken, so the time of day never moves them.
+                    Dim WeekCount As Long = CLng(Fix(M.PeriodicityDef)) \ 7
                     Select Case WeekCount
                         Case 1
                             S = gTr("Weekly")
@@ -248,7 +247,7 @@ Public Class frmMaintenances
                         Case 30
                             S = gTr("Every thirty weeks")
                     End Select
-                    S &= " " & GetDayOfWeekName(1 + CInt(M.PeriodicityDef) Mod 7)
+                    S &= " " & GetDayOfWeekName(1 + CInt(Fix(M.PeriodicityDef)) Mod 7)
                     Dim TSP As TimeSpan = TimeSpan.FromDays(M.PeriodicityDef)
                     S &= " " & TSP.Hours.ToString("00") & ":" & TSP.Minutes.ToString("00")
                     .Add(S)
@@ -310,7 +309,7 @@ Public Class frmMaintenances
         HTML.AppendLine("<title>" & PageTitle & "</title>")
         HTML.AppendLine("<meta name=vi60_defaultclientscript content=vbscript>")
         HTML.AppendLine("</head>")
-        HTML.AppendLine("<body style=font-family:'Verdana'; font-size: 10pt; color:black>")
+        HTML.AppendLine("<body style=""font-family:'Verdana'; font-size: 10pt; color:black"">")
     End Sub
     Private Sub Printout()
         Dim PathFile As String = basXML.CurrentPath
@@ -324,7 +323,7 @@ Public Class frmMaintenances
         ' StartHTML appends, so the builder is renewed for every report.
         HTML = New Text.StringBuilder
         StartHTML(gTr("Maintenance Report"))
-        HTML.AppendLine("<h2>" & HTMLFileName & "</h1>")
+        HTML.AppendLine("<h2>" & HTMLFileName & "</h2>")
         HTML.AppendLine(gTr("Produced") & ": " & Now.ToString("yyyy MMM dd HH:mm"))
 
         ' The report is built from the list view, so it shows the state of the last reload.
@@ -348,10 +347,11 @@ Public Class frmMaintenances
             Next
             HTML.Append("</table>")
         Next
-        HTML.AppendLine("</table>")
         HTML.AppendLine("</body></html>")
         ' Writes ASCII text and overwrites any existing report.
-        fso.OpenTextFile(PathFile, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse).Write(HTML.ToString)
+        Dim TS As Scripting.TextStream = fso.OpenTextFile(PathFile, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
+        TS.Write(HTML.ToString)
+        TS.Close()
 
         ' Opens the report with the program associated with .html files.
         Process.Start(PathFile)
