@@ -9,6 +9,7 @@ Public Class frmMsgBox
     End Sub
 
     Private Sub frmMsgBox_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        UnloadTimer.Stop()
     End Sub
 
     Private Sub frmMsgBox_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
@@ -73,9 +74,11 @@ Public Class frmMsgBox
         Dim width As Integer
         Dim missing As Integer
 
-        margin = txtBox.CreateGraphics.MeasureString("1", txtBox.Font).Height
-        height = txtBox.ClientSize.Height
-        extra = height - txtBox.CreateGraphics.MeasureString(msg, txtBox.Font).Height
+        Using g As Graphics = txtBox.CreateGraphics
+            margin = g.MeasureString("1", txtBox.Font).Height
+            height = txtBox.ClientSize.Height
+            extra = height - g.MeasureString(msg, txtBox.Font).Height
+        End Using
         newtext = ""
         If extra > margin Then
             ' Each blank line is one line height, and half the spare height goes above the text.
@@ -92,7 +95,9 @@ Public Class frmMsgBox
         End If
         txtBox.Text = newtext & msg
         ' Width of text
-        margin = txtBox.CreateGraphics.MeasureString(msg, txtBox.Font).Width
+        Using g As Graphics = txtBox.CreateGraphics
+            margin = g.MeasureString(msg, txtBox.Font).Width
+        End Using
         missing = txtBox.ClientSize.Width - margin
         If missing < 0 Then
             width = -missing
