@@ -127,9 +127,8 @@ Public Partial Class frmBaskets
                     End If
                     A &= str & "] "
                     str = r.Fields("OperatorOpening").Value.ToString
-                    ' InStr matches any name that occurs inside this text, such as "Operator" or
-                    ' "Closing", not just the two full names.
-                    If InStr("Operator Opening Operator Closing", str) > 0 Then str = gTR("Unknown")
+                    ' An empty name and the two placeholder logins show as "Unknown".
+                    If str.Length = 0 OrElse str = "Operator Opening" OrElse str = "Operator Closing" Then str = gTR("Unknown")
                     A &= str & ", "
                     A &= r.Fields("Baskets").Value.ToString
                 Catch ex As Exception
@@ -158,9 +157,8 @@ Public Partial Class frmBaskets
             .Clear()
             Do Until r.EOF
                 O = GetTextField("Login name", r)
-                ' Same substring test as in LoadSessions: names found inside this text are left
-                ' out of the list.
-                If InStr("Operator Opening Operator Closing", O) = 0 Then
+                ' The two placeholder logins are left out of the list.
+                If O <> "Operator Opening" AndAlso O <> "Operator Closing" Then
                     li = .Add(O)
                     If gOperator = O Then li.Font = New Font(li.Font, FontStyle.Bold)
                 End If

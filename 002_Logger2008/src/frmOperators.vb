@@ -9,6 +9,7 @@ Public Class frmOperators
     Dim cc As New List(Of Object)
 
     Private Sub Me_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        r.Close()
         Me.Dispose()
     End Sub
 
@@ -74,9 +75,8 @@ Public Class frmOperators
             r.MoveFirst()
             While Not r.EOF
                 s = r.Fields("[Login name]").Value.ToString
-                ' Any login name found inside this text is hidden, so a name such as "Closing" is
-                ' hidden as well.
-                If InStr("Operator Opening Operator Closing", s) = 0 Then
+                ' The operators named exactly "Operator Opening" and "Operator Closing" are hidden.
+                If s <> "Operator Opening" AndAlso s <> "Operator Closing" Then
                     .Rows.Add()
                     cRow += 1
                     cCol = 0
@@ -189,7 +189,7 @@ Public Class frmOperators
 
             For Each c As DataGridViewColumn In dtaBox.Columns
                 c.Width = w
-                If c.Name = gTR("PasswordChanged") Then c.Width += 50
+                If c.Name = "PasswordChanged" Then c.Width += 50
             Next
         End If
     End Sub
