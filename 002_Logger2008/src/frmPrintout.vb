@@ -20,6 +20,8 @@ Public Class frmPrintout
     Private Sub frmPrintouts_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         SavePosition(Me)
         gPrintout = False
+        If rAlarmsForBasket IsNot Nothing Then rAlarmsForBasket.Close()
+        If rExposures IsNot Nothing Then rExposures.Close()
         Dispose()
     End Sub
     Private Sub frmPrintouts_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -189,7 +191,7 @@ Public Class frmPrintout
         Try
             chkColors.Enabled =
                 PrintDialog1.PrinterSettings.SupportsColor
-            If chkColors.Enabled Then chkColors.Checked = GetSetting("Dralalia Logger 2008", Name, chkColors.Name, CInt(chkColors.Checked).ToString)
+            If chkColors.Enabled Then chkColors.Checked = GetSetting("Dralalia Logger 2008", Name, chkColors.Name, CInt(chkColors.Checked).ToString) Else chkColors.Checked = False
         Catch ex As Exception
 
         End Try
@@ -310,6 +312,7 @@ Public Class frmPrintout
         End If
 
         ' Printing waits for the timer tick rather than happening here.
+        If chkPrint.Checked Then frmBrowser.Browser.DocumentText = HTML.ToString
         tmrPrintout.Enabled = chkPrint.Checked
         If chkSave.Checked Then
 
@@ -319,8 +322,11 @@ Public Class frmPrintout
                                                         Scripting.IOMode.ForWriting,
                                                         True,
                                                         Scripting.Tristate.TristateFalse)
-            TS.Write(HTML.ToString)
-            TS.Close()
+            Try
+                TS.Write(HTML.ToString)
+            Finally
+                TS.Close()
+            End Try
 
         End If
 
@@ -521,7 +527,7 @@ Public Class frmPrintout
         SQL = "SELECT * FROM Baskets WHERE Counter = " & BasketID
         Bsk = gDB.OpenRecordset(SQL, RecordsetTypeEnum.dbOpenDynaset)
 
-        If Bsk.RecordCount = 0 Then Return ""
+        If Bsk.RecordCount = 0 Then Bsk.Close() : Basket.Close() : Return ""
 
         Bsk.MoveFirst()
 
@@ -535,6 +541,7 @@ Public Class frmPrintout
             ' the heading and the verifier line.
             BasketIsOpen = GetNumericField("SessionID", Bsk)
             SQL = "SELECT * FROM Session WHERE Counter = " & BasketIsOpen
+            Basket.Close()
             Basket = gDB.OpenRecordset(SQL, RecordsetTypeEnum.dbOpenDynaset)
 
             S = gTR("Basket") & " ID" & "=" &
@@ -770,6 +777,7 @@ Public Class frmPrintout
                                         VisitValues.MoveNext()
                                     End While
                                 End If
+                                VisitValues.Close()
                                 If Len(InstrumentSN) = 0 Then InstrumentSN = "&nbsp;"
                                 ' The tab makes AddHTML start a new cell, so each visit row lists
                                 ' Position, then Instruments, then Accessories.
@@ -809,6 +817,7 @@ Public Class frmPrintout
                                     End While
 
                                 End If
+                                VisitValues.Close()
                                 If Len(InstrumentSN) = 0 Then InstrumentSN = "&nbsp;"
                                 S &= vbTab & InstrumentSN & "<br />"
                             End If
@@ -826,6 +835,7 @@ Public Class frmPrintout
 
                 If chkAlarms.Checked Or View Then
                     VisitValues = gDB.OpenRecordset(SQL, RecordsetTypeEnum.dbOpenDynaset)
+                    VisitValues.Close()
 
                     InstrumentSN = GetTextField("AlarmsString", Bsk)
 
@@ -896,6 +906,8 @@ Public Class frmPrintout
 
             End If
 
+            Visits.Close()
+
             If chkVerifier.Checked And View = False Then
                 AddHTML(vbCrLf & vbCrLf & gTR(chkVerifier.Tag.ToString))
                 AddHTML(vbCrLf & gTR("Cleaning Result (OK / not OK):"))
@@ -914,6 +926,8 @@ Public Class frmPrintout
 
         Next
         Bsk.MoveNext()
+        Bsk.Close()
+        Basket.Close()
         ' The loop changed the global CurrentLanguage. Restoring it keeps gTR elsewhere in the
         ' user's language.
         CurrentLanguage = CurCult
