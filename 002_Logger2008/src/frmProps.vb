@@ -8,6 +8,7 @@ Imports System.Xml
 ''' </summary>
 Public Class frmProps
     Private cc As New List(Of Object)
+    Private BoldFont As Font
 
 
     ''' <summary>
@@ -20,6 +21,8 @@ Public Class frmProps
 
     Private Sub frmProps_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Me.Dispose()
+        If BoldFont IsNot Nothing Then BoldFont.Dispose()
+        BoldFont = Nothing
 
 
     End Sub
@@ -146,7 +149,8 @@ Public Class frmProps
                 End Select
                 ' This runs before the recursion below, so only the detail rows are bold. Copied
                 ' child nodes keep the tree font.
-                Dim f As New Font(tvwbox.Font, FontStyle.Bold)
+                If BoldFont Is Nothing Then BoldFont = New Font(tvwbox.Font, FontStyle.Bold)
+                Dim f As Font = BoldFont
                 For Each n As TreeNode In N2.Nodes
                     n.NodeFont = f
                 Next
