@@ -242,10 +242,11 @@ Public Class frmSMS
     End Sub
     Private Sub SaveMobilesAndEvents()
         Try
-            ' Any save error is swallowed and nothing tells the user.
+            ' Any save error is reported to the user.
             Mobiles.Save(gAppPath & "\SMS_Subscriptions.xml")
 
-        Catch ex As Exception  ' do nothing
+        Catch ex As Exception
+            MsgBox(gTR("Error") & vbCrLf & ex.Message, vbExclamation, Me.Text)
 
         End Try
 
@@ -454,7 +455,7 @@ Finished:
 
             Dim parts As String() = Split(s, "-")
             Dim cntry As String = parts(0)   ' coutry code
-            Dim area As String = parts(1)   ' area + number
+            Dim area As String = String.Join("", parts, 1, parts.Length - 1)   ' area + number
 
             If IsNumeric(area) AndAlso IsNumeric(cntry) Then
                 If CountryByCode.ContainsKey(cntry) Then
@@ -539,7 +540,8 @@ Finished:
 
         ' locate existing with this node ID
         Dim Xsubscription As XElement = Xsubscriber.Descendants("Subscription").FirstOrDefault( _
-                                            Function(p As XElement) CUShort(p.@NodeID) = ni.ID)
+                                            Function(p As XElement) CUShort(p.@NodeID) = ni.ID AndAlso _
+                                                                    p.@Group = Group)
 
         ' A new subscription starts active only if the node is already checked.
         If Xsubscription Is Nothing Then ' this subscription has not been set up yet
