@@ -103,8 +103,8 @@ Public Class frmSMSvalues
             If CStr(Subscription.@Prewarn) = "1" Then
                 GroupLabel.Text = gTR("Maintenance Prewarn")
             End If
-            SMSonHighCheck.Checked = CStr(Subscription.@Active) = "1"
-            SMSonLowCheck.Checked = CStr(Subscription.@Active) = "1"
+            SMSonHighCheck.Checked = CStr(Subscription.@SMSonHigh) = "1"
+            SMSonLowCheck.Checked = CStr(Subscription.@SMSonLow) = "1"
 
 
             If ni.Digital Then

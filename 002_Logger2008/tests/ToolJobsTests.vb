@@ -65,6 +65,20 @@ Public Class ToolJobsTests
         End Using
     End Sub
 
+    ''' <summary>OK in an instrument's SMS values keeps what its subscription says on high and on low.</summary>
+    <Fact>
+    Public Sub SmsValuesOkKeepsTheSmsOnHighAndLowOfTheSubscription()
+        Using app As New TempAppPath
+            app.OpenExample()
+            Dim Mobile As XElement = <Mobile><Subscriptions><Subscription HighValue="30" LowValue="10" SMSonHigh="1" SMSonLow="0" Active="1" Group="Instrument Alarms"/></Subscriptions></Mobile>
+            Dim Subscription As XElement = Mobile.<Subscriptions>.<Subscription>.Single
+            Forms.frmSMSvalues.SetElements(GetNodeInfosOfXmlName("Instrument").First, Subscription)
+            app.Answer(New Action(Of Form)(Sub(f) CType(f, frmSMSvalues).OKButton.PerformClick()))
+            Forms.frmSMSvalues.ShowDialog()
+            Assert.Equal({"1", "0"}, {Subscription.@SMSonHigh, Subscription.@SMSonLow})
+        End Using
+    End Sub
+
     <Fact>
     Public Sub LogSettingsSavesTheNewFileNameOfTheLog()
         Using app As New TempAppPath
