@@ -242,6 +242,7 @@ QQ:
 									' value of 0 disables the timer, because a Timer Interval must
 									' be at least 1.
 									frmLogger.tmrSetpoint.Interval = (Value * 1000 * 60)
+									frmLogger.tmrSetpoint.Enabled = TransMissionOngoing
 								End If
 							Case "Save Value Interval"
 								If Value > 0 Then frmLogger.tmrSaveValues.Interval = Value * 1000
@@ -259,9 +260,10 @@ QQ:
 								If Value > 0 Then frmLogger.tmrRefresh.Interval = 1000 * Value
 							Case "Graph Refresh Interval"
 								If Value > 0 Then frmInstruments.tmrGraph.Interval = 1000 * Value
-							' VB cases do not fall through, so changing the flag number only saves
-							' it.
+							' VB cases do not fall through, so changing the flag number recomputes
+							' the presence timer here.
 							Case "Flag number for Logger presence"
+								frmLogger.tmrLoggerPresent.Enabled = transmissionongoing AndAlso Value > 0
 							Case "Frequency for sending Flag for Logger presence"
 								If Value > 0 Then frmLogger.tmrLoggerPresent.Interval = 1000 * Value
 

@@ -111,6 +111,29 @@ Public Class LoggingTests
         End Using
     End Sub
 
+    ''' <summary>Flag number 0 for Logger presence, set in Settings while logging, stops sending the flag.</summary>
+    <Fact>
+    Public Sub FlagNumberZeroForLoggerPresenceStopsItsTimerWhileLogging()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            Dim Change As Func(Of String, Action(Of Form)) =
+                Function(Text) Sub(f)
+                                   Dim s As frmSettings = CType(f, frmSettings)
+                                   Dim n As TreeNode = TempAppPath.Node(s.tvwBox.Nodes, Text)
+                                   TempAppPath.Run(s, "tvwBox_NodeMouseDoubleClick", s.tvwBox, New TreeNodeMouseClickEventArgs(n, MouseButtons.Left, 2, 0, 0))
+                                   s.Close()
+                               End Sub
+            app.Answer(Change("Flag number for Logger presence = 0"), "5")
+            frm.mnuSettings.PerformClick()
+            StartLogger(app, frm)
+            Assert.True(frm.tmrLoggerPresent.Enabled)
+            app.Answer(Change("Flag number for Logger presence = 5"), "0")
+            frm.mnuSettings.PerformClick()
+            Assert.False(frm.tmrLoggerPresent.Enabled)
+            Assert.Equal(0, app.Unanswered)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub BasketsAnalyzerPrintsAndListsTheVisitsOfALoggedBasket()
         Using app As New TempAppPath
