@@ -704,7 +704,7 @@ Public Class frmSimulation
                 If RobotMessages.ContainsKey(ipu.ni.DralaliaBusAddress) Then
                     Dim r As Dictionary(Of String, String) = RobotMessages.Item(ipu.ni.DralaliaBusAddress)
                     If r.ContainsKey("*" & theIndex.ToString("00")) Then
-                        r.Item(theIndex.ToString("00")) = Text
+                        r.Item("*" & theIndex.ToString("00")) = Text
                         theItem.Text = theIndex.ToString("00") & " = " & Text
                     End If
 
@@ -839,7 +839,7 @@ Public Class frmSimulation
         ' Both statements after Then depend on the list being visible. A second click on the same
         ' button only hides the list, while a different button falls through and reloads it.
         If IOsListView.Visible Then IOsListView.Visible = False : If IOsListView.Tag Is button Then Exit Sub
-        ReloadIOsList(CurrentIpu, button)
+        IOsListView.Tag = Nothing : ReloadIOsList(CurrentIpu, button)
         IOsListView.Tag = button : IOsListView.Visible = True
 
         Dim P As Drawing.Point = SplitContainer1.Panel2.PointToScreen(button.Location)
@@ -1104,7 +1104,7 @@ Public Class frmSimulation
             Else
                 ' Small values keep 6 decimals with the leading "0." removed. For example,
                 ' 0.012345 becomes 12345, right-aligned in 10 characters.
-                Dim j As Double = Math.Round(t, 6), v As String = Mid(j.ToString, 3)
+                Dim j As Double = Math.Round(t * 1000000), v As String = j.ToString("0")
                 j = Val(v) : v = j.ToString
 
                 s = StrDup(s.Length - v.Length, " ") & v
