@@ -19,14 +19,16 @@ Module RegistryActions
             key = .CreateSubKey(".cmex")
             ' The default value names the cmexFile class, which must match the key created below.
             key.SetValue("", "cmexFile", Microsoft.Win32.RegistryValueKind.String)
+            key.Close()
             key = .CreateSubKey("cmexFile\shell\open\command")
             ' Quoting %1 keeps a file path containing spaces as one argument.
-            key.SetValue("", strExe & " ""%1"" ", Microsoft.Win32.RegistryValueKind.String)
+            key.SetValue("", """" & strExe & """ ""%1"" ", Microsoft.Win32.RegistryValueKind.String)
+            key.Close()
+            SaveSetting(gAppPath & "\TR2008", "File Association", My.User.Name, "1")
           Catch ex As Exception
             If Not gExec Then Stop
           End Try
-          ' This runs even when writing the keys failed, so registration is not attempted again.
-          SaveSetting(gAppPath & "\TR2008", "File Association", My.User.Name, "1")
+          If strAppKey IsNot Nothing Then strAppKey.Close()
 
         End With
       End With
