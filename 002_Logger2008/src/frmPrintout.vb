@@ -341,7 +341,7 @@ Public Class frmPrintout
         End Try
     End Sub
     Private Sub StartHTML(ByVal PageTitle As String)
-        HTML.AppendLine("<!DOCTYPE html PUBLIC '-//W3C//DTD XHTML 1.1//EN' 'http://www.w3.org/gTR/xhtml11/DTD/xhtml11.dtd'>")
+        HTML.AppendLine("<!DOCTYPE html PUBLIC '-//W3C//DTD XHTML 1.1//EN' 'http://www.w3.org/TR/xhtml11/DTD/xhtml11.dtd'>")
         HTML.AppendLine("<html xmlns='http://www.w3.org/1999/xhtml' >")
         HTML.AppendLine("<head>")
         HTML.AppendLine("<meta name=generator content='Dralalia Software - Dralalia Logger 2008'>")

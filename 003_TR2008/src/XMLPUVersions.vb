@@ -21,7 +21,9 @@ Module XMLPUVersions
 
         If (Ver Like "##.##") Then
             'check in the XML file
-            For Each InstructionVersion In GetAvailablePUVersions.Values
+            Dim AvailableVersions As Dictionary(Of Integer, String) = GetAvailablePUVersions()
+            If AvailableVersions Is Nothing Then Return False
+            For Each InstructionVersion In AvailableVersions.Values
                 ' Exact text comparison against the Ver attributes in the file.
                 If InstructionVersion = Ver Then Return True
             Next
@@ -265,6 +267,7 @@ Module XMLPUVersions
 
         Dim AllGroupedInstructions As New Dictionary(Of String, Collection)
         Dim PUVer As Version = ReadPUVersion(ver)
+        If PUVer Is Nothing Then Return ""
         For Each Instr In PUVer.Instructions.Values
             If Instr.Help.Length > 0 Then
                 ' Instructions with identical Help text share one quick help paragraph keyed by
@@ -278,7 +281,7 @@ Module XMLPUVersions
 
         ' This will be the header of HTML
         strbOutput.Append(
-            "<!DOCTYPE html PUBLIC '-//W3C//DTD XHTML 1.0 Transitional//EN' http://www.w3.org/gTR/xhtml1/DTD/xhtml1-transitional.dtd'>")
+            "<!DOCTYPE html PUBLIC '-//W3C//DTD XHTML 1.0 Transitional//EN' 'http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd'>")
         strbOutput.Append(Title & "<html xmlns='http://www.w3.org/1999/xhtml' >")
         If PUVer.Year > 0 Then Year = PUVer.Year.ToString Else Year = ""
         If PUVer.Month > 0 Then Year &= " " & Split("jan feb mar apr may jun jul aug sep oct nov dec", " ")(PUVer.Month - 1)
@@ -298,7 +301,7 @@ Module XMLPUVersions
         strbOutput.Append(Title & "<br/><a href='#Group'>" & TRI("Instructions by Group") & "</a>")
 
         ' output to the HTML the configuration
-        strbOutput.Append(Title & "<h4><a name='#Config'>" & TRI("Configuration") & "</a></h4>")
+        strbOutput.Append(Title & "<h4><a name='Config'>" & TRI("Configuration") & "</a></h4>")
         Subtitle = ""
         ' TextBreak starts empty, so the first line gets no break and every later line is prefixed
         ' with "<br/>".
@@ -312,7 +315,7 @@ Module XMLPUVersions
         Next
         strbOutput.Append(Subtitle)
 
-        strbOutput.Append(Title & "<h4><a name='#All'>" & TRI("All Instructions") & "</a></h4>")
+        strbOutput.Append(Title & "<h4><a name='All'>" & TRI("All Instructions") & "</a></h4>")
 
         strbOutput.Append(Title & "<table border='1' cellspacing='0' cellpadding='5'>")
         strbOutput.Append(Title & "<tr><td width='60%'><strong>" & TRI("Instruction") & "</strong>")
@@ -332,7 +335,7 @@ Module XMLPUVersions
             End If
             ' The "BL" prefix keeps the definition-row anchor apart from the quick help anchor of
             ' the same mask.
-            Subtitle = "<a name='#BL" & ReplaceReservedCharacters(Instr.Mask) & "'><strong>" & ArgText & "</strong></a>"
+            Subtitle = "<a name='BL" & ReplaceReservedCharacters(Instr.Mask) & "'><strong>" & ArgText & "</strong></a>"
             Subtitle = Subtitle & TextBreak & "(ASCII = " & Instr.Mask & ")<br/>" & TRI(Instr.Description) & " " & QuickHelpIDs
             ' Add the Type of instruction
             For Each Group In Instr.Groups.Values
@@ -364,7 +367,7 @@ Module XMLPUVersions
         strbOutput.Append(Title & "</table>")
 
         ' now list by instruction groupname
-        strbOutput.Append(Title & "<h4><a name='#Group'>" & TRI("Instructions by Group") & "</a></h4>")
+        strbOutput.Append(Title & "<h4><a name='Group'>" & TRI("Instructions by Group") & "</a></h4>")
         For Each InstructionGroupname In PUVer.Groups.Values
             strbOutput.Append(Title & "<p/><strong><a name='" & InstructionGroupname & "'>" & TRI(InstructionGroupname) & "</a></strong>")
             For Each Instr In PUVer.Instructions.Values
@@ -372,9 +375,9 @@ Module XMLPUVersions
                     If Instr.Mask = "§" Then ' Empty Instruction
                         ArgText = TRI("Empty Instruction")
                     Else
-                        ArgText = Instr.Display
+                        ArgText = ReplaceReservedCharacters(Instr.Display)
                     End If
-                    DisplayNameLink = "<a href='#BL" & ReplaceReservedCharacters(Instr.Mask) & "' title='" & TRI(Instr.Description) & "'> " & TRI("Definition") & "</a>"
+                    DisplayNameLink = "<a href='#BL" & ReplaceReservedCharacters(Instr.Mask) & "' title='" & ReplaceReservedCharacters(TRI(Instr.Description)) & "'> " & TRI("Definition") & "</a>"
                     HelpLink = "<a href ='#" & ReplaceReservedCharacters(Instr.Mask) & "'>" & TRI("Help") & "</a>"
                     If Group = InstructionGroupname Then
                         strbOutput.Append(Title & "<br/>" & ArgText & " " & DisplayNameLink & " " & HelpLink)
@@ -397,7 +400,7 @@ Module XMLPUVersions
                 Else
                     ArgText = ReplaceReservedCharacters(Instr.Display)
                 End If
-                Subtitle = Text & Title & TextBreak & "<strong><a name='#" & DisplayNameLink & "'>" &
+                Subtitle = Text & Title & TextBreak & "<strong><a name='" & DisplayNameLink & "'>" &
                            ArgText & "</a> <a href='#BL" & DisplayNameLink & "' title='"
                 Text = Subtitle & ReplaceReservedCharacters(TRI(Instr.Description)) & "'> " & TRI("Definition") & "</a></strong>"
                 TextBreak = "<br/>"

@@ -14,7 +14,7 @@ Module basListing
             ' This replaces the module-level sb, so anything appended to sb before Starter runs is
             ' discarded.
             sb = New StringBuilder
-            sb.AppendLine("<!DOCTYPE html PUBLIC '-//W3C//DTD XHTML 1.1//EN' 'http://www.w3.org/gTR/xhtml11/DTD/xhtml11.dtd'>")
+            sb.AppendLine("<!DOCTYPE html PUBLIC '-//W3C//DTD XHTML 1.1//EN' 'http://www.w3.org/TR/xhtml11/DTD/xhtml11.dtd'>")
             sb.AppendLine("<html xmlns='http://www.w3.org/1999/xhtml' >")
             sb.AppendLine("<head>")
             sb.AppendLine("<title>" & PageTitle & "</title>")
