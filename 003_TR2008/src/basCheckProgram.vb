@@ -29,7 +29,12 @@ Module basCheckProgram
         Try
             ' The file is created or overwritten. Write failures are shown to the user, while a
             ' failure to open the finished report is ignored.
-            fso.OpenTextFile(sPath, Scripting.IOMode.ForWriting, True).Write(sb.ToString)
+            Dim ts As Scripting.TextStream = fso.OpenTextFile(sPath, Scripting.IOMode.ForWriting, True)
+            Try
+                ts.Write(sb.ToString)
+            Finally
+                ts.Close()
+            End Try
             Try
                 Process.Start(sPath)
             Catch ex As Exception
