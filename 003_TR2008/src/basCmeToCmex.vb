@@ -55,7 +55,7 @@ Module basCmeToCmex
                 ' procedure names only.
                 i = InStr(Trolley, vbCr + "P")
                 If i = 0 Then
-                    If Trolley Like "P*" + vbCr Then
+                    If Trolley Like "P*" Then
                         i = 1
                     End If
                 End If
