@@ -126,9 +126,8 @@ Module basCompare
                 f1 = 0
                 f = 0
                 ' Se sono nel treeview a destra del confronto, le forme sono TG(X), altriment LL(X)
-                Do
-                    ' The Do loop always runs at least once. A routine with no rows on this side
-                    ' throws at index 0, and the Catch ends the function.
+                Do Until deltaCount > mymux1.Count - 1
+                    ' The Do loop is skipped when this side of the routine has no rows.
                     nX = mymux1(deltaCount)
                     Ni1 = nX.Tag
                     Xml = dxml(nX)
@@ -144,7 +143,7 @@ Module basCompare
                     ' other side's string.
                     f = InStr(comparison, sb.ToString() & sBack)
                     ' IF MISSING ROW FROM COMPARISON
-                    If f = 0 Or deltaCount = mymux1.Count - 1 Then
+                    If f = 0 Then
                         X = sb.ToString()
                         ' If the same block text already closed earlier on this side, only the
                         ' first list is kept under that key.
@@ -164,7 +163,7 @@ Module basCompare
                             End If
                         ElseIf (sPrev = sBack And sBack <> Chr(2) & "§") AndAlso InStr(comparison, sBack & sBack) = 0 Then
                             ' è stata riscontrata la seconda volta del medesimo set di codice, nel treview opposto. Quindi siamo di fronte ad un delta associato
-                            target.Add(sBack, New List(Of TreeNode))
+                            If Not target.ContainsKey(sBack) Then target.Add(sBack, New List(Of TreeNode))
                             target(sBack).Add(nX)
                             addToList = False
                         End If
@@ -176,7 +175,10 @@ Module basCompare
                     End If
                     sPrev = sBack
                     deltaCount += 1
-                Loop Until deltaCount > mymux1.Count - 1
+                Loop
+                ' Stores the block still open after the last row
+                X = sb.ToString()
+                If ll1.Count > 0 AndAlso Not target.ContainsKey(X) Then target.Add(X, ll1)
             Next
         Catch ex As Exception
             If Not gExec Then MsgBox(ex.Message)
@@ -224,7 +226,7 @@ Module basCompare
         ' corrispondere a chi. Dovrei allora che un nodo è individuato 
         ' unvocamente dalla propeità else. ora, le liste abbinabili, ossia con la stessa proprietà e con totale corrispondenza a livello delle 
         ' Properties potrebbero essere individuate.
-        If LL.Count < 3 Then Exit Function
+        If LL.Count >= 3 Then
 
 
         ' Dò un numero progressivo ai deltaCount. Se liste con lo stesso rumero progressivo sono abbinabili...
@@ -237,13 +239,13 @@ Module basCompare
             deltaCount = 0
             For Each X In LL.Keys
                 ' Positions count keys in enumeration order, starting from 0, and the first two
-                ' keys and the last one are skipped. TG positions start counting at 2. So a key at
-                ' position 2 in LL and first in TG (also 2) counts as the same place and is not
+                ' keys and the last one are skipped. TG positions also start counting at 0, so a
+                ' key at the same position in LL and TG counts as the same place and is not
                 ' pairable.
                 If deltaCount > 1 AndAlso deltaCount < LL.Keys.Count - 1 Then
                     _nl.Add(X, deltaCount)
                     If TG.ContainsKey(X) Then
-                        l = 2
+                        l = 0
                         For Each XT As String In TG.Keys
                             If XT = X Then
                                 _nt.Add(X, l)
@@ -290,14 +292,13 @@ Module basCompare
             If Abbinabili.Count > 1 Then
 
                 ' Buckets 0 to 100 are keyed by the left block's length. A block longer than 100
-                ' rows throws at the lookup below, and the Catch then ends the function before the
-                ' missing marks.
+                ' rows gets no bucket, as only lengths 1 to 10 are coloured.
                 For l = 0 To 100
                     XX.Add(l, New List(Of String))
                 Next
 
                 For Each X In Abbinabili.Keys
-                    XX(Abbinabili(X)(0).Count).Add(X)
+                    If XX.ContainsKey(Abbinabili(X)(0).Count) Then XX(Abbinabili(X)(0).Count).Add(X)
                 Next
                 Dim RowCount As Integer = 0, RowDoneCount As Integer = 0
 
@@ -333,6 +334,8 @@ Module basCompare
             If Not gExec Then MsgBox(ex.Message)
             Exit Function
         End Try
+
+        End If
 
         ' Questa parte potrebbe sostituire tranquillamente la parte che aggiunge Not found on the other side a tutte
         ' le missing rows
@@ -376,6 +379,7 @@ Module basCompare
         ' il confronto causa presenza di eventuali errori
         Dim healthy As Boolean = CheckStructure()
         If Not healthy Then
+            LoadingDocument = False
             Exit Sub
         End If
 
@@ -442,7 +446,7 @@ Module basCompare
                     CodeNode = CType(robot, XmlElement).GetAttribute("Number")
                     ' An element without a Number is listed by its tree text and is still added as
                     ' an empty entry.
-                    If CodeNode.Length = 0 Then ControllerCodeLeft1 &= vbCrLf & NodePerXML(robot).Text
+                    If CodeNode.Length = 0 Then ControllerCodeLeft1 &= vbCrLf & If(i = 0, NodePerXML(robot), ImpNodePerXML(robot)).Text
                     ' One-digit numbers get a leading zero, so "7" and "07" compare equal.
                     If CodeNode.Length = 1 Then CodeNode = "0" & CodeNode ' E' andato bene per comporre una stringa ad hoc
                     ' di codice che volendo potremmo utilizzare anche per verificare bibbiotecamente la posizione nello stack muldimen-
@@ -454,7 +458,7 @@ Module basCompare
                     If p > 0 Then MsgDup = Mid(MsgDup, p + 2)
                     ' The surrounding spaces make this match whole numbers only, so "12" is not
                     ' found inside "112".
-                    If InStr(MsgDup & " ", " " & codeNode & " ") > 0 Then
+                    If InStr(" " & MsgDup & " ", " " & codeNode & " ") > 0 Then
                         ' This assigns rather than appends, so the duplicate message appears once
                         ' however many duplicates exist.
                         Missing3 = vbCrLf & basTranslator.gTR("Duplicate number of Robot / Liftout found")

@@ -18,7 +18,8 @@ Public Class ToolJobsTests
     Public Sub ImportCompareAndCopyFromTheImport()
         OpenLine()
         Dim Other As String = WriteCopy("Other.cmex", "<I A=""S3"" C=""50 % of maximum Speed"" />", "<I A=""S4"" C=""Full speed"" />",
-                                        "<I A=""#01"" C=""Rinse"" />", "<I A=""#01"" C=""Rinse twice"" />")
+                                        "<I A=""#01"" C=""Rinse"" />", "<I A=""#01"" C=""Rinse twice"" />",
+                                        "<I A=""G05-02"" C=""Tank 3 free"" />" & vbLf & "        <I A=""J"" C="""" />", "<I A=""G05-02"" C=""Tank 3 free"" />")
         ' Import > Import File, past its file dialog.
         f.mnuImportFile.Checked = True
         f.tvwImp.Visible = True
@@ -31,6 +32,8 @@ Public Class ToolJobsTests
         Assert.Equal(Color.Red, Instruction(f.tvwBox, 1, 3).Parent.ForeColor)
         Assert.Equal(Color.White, Instruction(f.tvwImp, 1, 4).BackColor)
         Assert.Equal(Color.Green, Instruction(f.tvwImp, 2, 0).ForeColor)
+        ' The End of Program missing at the end of the other Prg N°66 is marked too.
+        Assert.Equal(Color.Yellow, Instruction(f.tvwBox, 1, 0).Parent.NextNode.LastNode.BackColor)
 
         f.tvwImp.SelectedNode = Instruction(f.tvwImp, 1, 3)
         CallPrivate(f, "tvwImp_KeyDown", f.tvwImp, New KeyEventArgs(Keys.Control Or Keys.C))
