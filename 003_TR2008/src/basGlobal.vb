@@ -19,9 +19,9 @@ Module basGlobal
     Public OneLetterTypes As New Dictionary(Of String, String)    'dictionary used to convert letters into variable types
     Public Meridian As Boolean = False              'If true Tr2008 works with Meridian
     Public Declare Function InternetGetConnectedState Lib "wininet" _
-(ByRef dwFlags As Long, _
-ByVal dwReserved As Long) _
-As Long
+(ByRef dwFlags As Integer, _
+ByVal dwReserved As Integer) _
+As Integer
 
     ''' <summary>
     ''' Held in lower case. Initialize replaces it with a different share when running from a
@@ -298,6 +298,7 @@ As Long
             n = b(t)
             If Len(rs) = 0 Then
                 rs = Format(CInt(n), f)
+                k = n - 1
             Else
                 If n = l + 1 Then
                     k = n
@@ -306,7 +307,7 @@ As Long
                         rs = rs & "-" & Format(CInt(l), f)
                     End If
                     rs = rs & ", " & Format(CInt(n), f)
-                    k = 0
+                    k = n - 1
                 End If
             End If
             ' The last value closes an open run here, since no later gap will.
@@ -401,9 +402,10 @@ As Long
             L = 44
             F = 5
         End If
-        ' Len(s) is read once when the loop starts, and the scan stops at the limit.
-        For k As Integer = F To Len(s)
-            If k > L Then Exit For
+        ' Len(s) is read on each pass, so expanded text is scanned too, and the scan stops at the limit.
+        Dim k As Integer = F
+        Do While k <= Len(s)
+            If k > L Then Exit Do
             c = Mid(s, k, 1)
             ' Any character outside printable ASCII 32-126 becomes its table value, or "*" when it
             ' has none. A lower-case source forces lower case, so Ö gives OE and ö gives oe.
@@ -417,7 +419,8 @@ As Long
                 End If
                 s = Left(s, k - 1) & a & Mid(s, k + 1)
             End If
-        Next
+            k = k + 1
+        Loop
 
         ' Truncation happens only here, so with Silent set characters are replaced but the string
         ' is not cut to the limit.
@@ -483,7 +486,7 @@ As Long
         Dim r As String = s
         ' m is the number of spaces to add. With Align 1 an odd count puts the extra space on the
         ' right, e.g. "ab" at width 5 gives " ab  ". Any other Align returns s unchanged.
-        Dim m As Integer = Total - r.Length
+        Dim m As Integer = Math.Max(0, Total - r.Length)
         Select Case Align
             Case 0
                 ' Spaces go before the text here and after it in case 2.
@@ -498,10 +501,10 @@ As Long
     End Function
 
     Friend Function TestInternetConnection() As Boolean
-        Dim connType As Long
-        Dim isOnline As Long
+        Dim connType As Integer
+        Dim isOnline As Integer
         connType = 0
-        isOnline = InternetGetConnectedState(connType, 0&)
+        isOnline = InternetGetConnectedState(connType, 0)
         ' Online is judged only from the modem (1), LAN (2) and proxy (4) flags that WinINet sets
         ' in dwFlags.
         TestInternetConnection = ((connType And 1) = 1) Or _
