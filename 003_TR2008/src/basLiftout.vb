@@ -128,7 +128,9 @@ Module basLiftout
         Try
             ' An existing file with the same title is overwritten. The path is returned whether or
             ' not the write succeeded.
-            fso.OpenTextFile(fn, Scripting.IOMode.ForWriting, True).Write(sb.ToString)
+            Dim ts As Scripting.TextStream = fso.OpenTextFile(fn, Scripting.IOMode.ForWriting, True)
+            ts.Write(sb.ToString)
+            ts.Close()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
