@@ -218,6 +218,8 @@ Friend Module basNodeFinder
 
             For Each a As Argument In i.Arguments.Values
                 VV = GetArgumentValueFromASCII(Ins, i, a)
+                Dim xb As XmlNode = xr
+                Att = ""
                 s = ""
                 If VV.Length > 0 Then
                     Li = ""
@@ -265,17 +267,17 @@ Friend Module basNodeFinder
                         Att = "N"
                         pre = gTR("Liftout") & " "
                         ' The Liftout and Robot siblings are searched from the parent. xr stays at
-                        ' the parent for the later arguments of this instruction.
-                        xr = xr.ParentNode
+                        ' the robot for the later arguments of this instruction.
+                        xb = xr.ParentNode
                     ElseIf InStr(" Robot RobotOptional", a.Name) > 0 Then
                         Li = "Robot[@Number='" & VV & "']"
                         Att = "N"
                         pre = gTR("Robot") & " "
-                        xr = xr.ParentNode
+                        xb = xr.ParentNode
                     Else
                     End If
                     If Li.Length > 0 Then
-                        nx = xr.SelectSingleNode(Li)
+                        nx = xb.SelectSingleNode(Li)
                         If nx IsNot Nothing Then
                             Xl = nx
                             s = pre & Xl.GetAttribute(Att) ' if found exact attribute value
@@ -816,9 +818,8 @@ Friend Module basNodeFinder
         Dim s As String = n.Text
         Try
             If s Like Liker Then
-                ' A FullPath already present makes Add throw. The catch then skips the children of
-                ' this node.
-                dd.Add(n.FullPath, n)
+                ' A FullPath already present is not added again.
+                If Not dd.ContainsKey(n.FullPath) Then dd.Add(n.FullPath, n)
             End If
             For Each Nd As TreeNode In n.Nodes
                 mSearchAllNodes(dd, Nd, Liker)
