@@ -17,7 +17,7 @@ Module basRobotData
             ' Opened non-exclusive and read-only.
             Db = Engine.OpenDatabase(CRD, False, True)
             RobotDataRCS = Db.OpenRecordset("Robot Data", DAO.RecordsetTypeEnum.dbOpenDynaset)
-            Do
+            Do While Not RobotDataRCS.EOF
                 TypeF = CStr(RobotDataRCS.Fields("Type").Value)
                 ' A type is added once per record, so it repeats when several records share it.
                 ' Its grips accumulate in one shared collection.
@@ -28,7 +28,7 @@ Module basRobotData
                     Grips = New Collection
                     RobotGrips.Add(TypeF, Grips)
                 End If
-                GripText = CStr(RobotDataRCS.Fields("Grip").Value)
+                GripText = If(IsDBNull(RobotDataRCS.Fields("Grip").Value), "", CStr(RobotDataRCS.Fields("Grip").Value))
                 ' Grips are comma separated and trimmed, so "A, B" gives "A" and "B". An empty
                 ' field adds one empty grip.
                 g = Split(GripText, ",")
@@ -37,7 +37,7 @@ Module basRobotData
                     Grips.Add(gi.Trim)
                 Next
                 RobotDataRCS.MoveNext()
-            Loop While Not RobotDataRCS.EOF
+            Loop
         Else
             MsgBox("File not found" & vbNewLine & CRD, MsgBoxStyle.Critical)
             End
