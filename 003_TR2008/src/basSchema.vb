@@ -42,11 +42,16 @@ Module basSchema
     End Function
     ''' <summary>
     ''' Every global item whose name equals Type is read into pn, whatever its kind, so a name
-    ''' shared by several kinds adds all of them. Simple types and annotations are matched but not
-    ''' read.
+    ''' shared by several kinds adds all of them, unless an ancestor of pn already has that type.
+    ''' Simple types and annotations are matched but not read.
     ''' </summary>
     Private Sub ReadXMLSchemaDefinition(ByVal Type As String, pn As XSDNode)
         Dim o As Object
+        Dim anc As XSDNode = pn.Parent
+        Do While anc IsNot Nothing
+            If Type <> "" AndAlso anc.Type = Type Then Exit Sub
+            anc = anc.Parent
+        Loop
         For Each o In gSchema.Items
             If TypeOf o Is XmlSchemaAttribute Then
                 Dim a As XmlSchemaAttribute
