@@ -192,9 +192,10 @@ Module basUSB
                   End If
 
                   If seq <> lastSeq Then
-                     ' A 255 arriving while 0 is expected is accepted as wrap-around.
+                     ' A 255 arriving while 0 is expected is a repeat across the wrap-around.
                      If lastSeq = 0 And seq = 255 Then
-                        lastSeq = 0
+                        lastSeq = 255
+                        XMLText = ""
                      ElseIf seq = lastSeq - 1 Then
                         lastSeq = seq
                         XMLText = ""
@@ -215,7 +216,7 @@ Module basUSB
          ' Year 1 is the unset Date, so this runs once, when the collected text first contains
          ' "{". Later, Year > 2000 means the transfer has started.
          If TimeDateStarted.Year = 1 AndAlso
-            InStr(strOut.ToString(), "{") > 0 Then
+            InStr(strOut.ToString() & XMLText, "{") > 0 Then
             frmMain.txtBox.Text = ""
             TimeDateStarted = Now
 
@@ -588,7 +589,12 @@ retry:   If SendWithWait(Chr(&H1B) & "/" & Chr(0)) Then
                      End If
                      ' Now I know is ok so I can untick
                      pagesTransferred.Add(pageType)
-                     frmMain.ToggleCheckmark(PageToProcess.Item(pageType))
+                     ' Unticking one of Messages and PrcNames unticks the other too.
+                     If pageType = "Messages" AndAlso Not PageToProcess.ContainsKey(pageType) Then
+                        frmMain.ToggleCheckmark(PageToProcess.Item("PrcNames"))
+                     Else
+                        frmMain.ToggleCheckmark(PageToProcess.Item(pageType))
+                     End If
                      If pageType <> "Messages" Then
                         PrintText(vbCrLf & pageType, 0, False, False, False, Color.DarkGreen.Name, 0)
                      End If

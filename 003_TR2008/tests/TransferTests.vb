@@ -27,8 +27,8 @@ Public Class TransferTests
     ''' Opens a copy of Line.cmex with the board attached, as the program does at start, and
     ''' selects the node named.
     ''' </summary>
-    Private Sub OpenLineAt(ByVal Selected As String)
-        OpenLine()
+    Private Sub OpenLineAt(ByVal Selected As String, ParamArray Edits() As String)
+        OpenLine(Edits)
         f.tvwBox.SelectedNode = FindNode(f.tvwBox.Nodes, Selected)
         ' The menus follow the selection on the next tick of the refresh timer.
         f.EnableControls()
@@ -117,6 +117,18 @@ Public Class TransferTests
         Assert.Contains("End of Transfer", f.txtBox.Text)
         Assert.False(CType(Robot("01").SelectSingleNode("Programs/R[@X='01']"), XmlElement).HasAttribute("Checked"))
         Assert.False(CType(Robot("01").SelectSingleNode("Messages"), XmlElement).HasAttribute("Checked"))
+    End Sub
+
+    <Fact>
+    Public Sub PcToProgrammerWithOnlyPrcNamesCheckedSendsThemOnTheMessagesPageAndUnticksThem()
+        OpenLineAt("Robot 01", "<R X=""01"" T=""Prg"" Checked=""1"">", "<R X=""01"" T=""Prg"">", "<Messages Checked=""1"">", "<Messages>",
+                   "<PrcNames>", "<PrcNames Checked=""1"">", "<D X=""01"" D=""Unload"" />", "<D X=""01"" D=""ÄÄÄÄÄÄ"" />")
+        File.WriteAllLines(Path.Combine(Board, "replies.txt"), {"A0 ""{""", "A0 ""{""", "A0 ""}"""})
+        f.mnuPCProgrammer.PerformClick()
+        ' STX P01, then each Ä as AE, CR.
+        Assert.Equal("A0 1B E0 03 14 02 50 30 31 41 45 41 45 41 45 41 45 41 45 41 45 0D 00 02 00 CE B7 FF FF", Sent()(3))
+        Assert.Contains("End of Transfer", f.txtBox.Text)
+        Assert.False(CType(Robot("01").SelectSingleNode("PrcNames"), XmlElement).HasAttribute("Checked"))
     End Sub
 
     <Fact>
