@@ -756,7 +756,8 @@ NextChildNode:
                 gDoc.Save(Path)
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message & vbCrLf & gTR("Could not save the file"), MsgBoxStyle.Exclamation)
+            Exit Sub
         End Try
 
         ClearUndoRedoManager()
@@ -968,8 +969,8 @@ NextChildNode:
             Else
                 Dim prevNode As TreeNode = p.PrevNode
                 If prevNode IsNot Nothing Then
-                    sPreviousCode = Left(prevNode.Text, 2)
-                    ' Reads only the first two characters of the previous caption.
+                    sPreviousCode = Left(prevNode.Text, 3)
+                    ' Reads the first three characters of the previous caption.
                     If IsNumeric(sPreviousCode) Then ln = CInt(sPreviousCode) + 1
                 End If
             End If
@@ -1089,6 +1090,7 @@ NextChildNode:
 
     Private Sub Map_gDoc_to_mDoc()
         gDoc_To_mDoc_Map = New Dictionary(Of XmlElement, XmlElement)
+        mDoc_To_gDoc_Map = New Dictionary(Of XmlElement, XmlElement)
         mNodeMapper(gDoc.DocumentElement, mDoc.DocumentElement)
     End Sub
     Private Sub mNodeMapper(ByVal g As XmlElement, ByVal m As XmlElement)
@@ -1196,6 +1198,7 @@ NextChildNode:
                 If eRoot.GetAttribute("PUversion") Like "##.##.##" Then _
                     eRoot.SetAttribute("PUversion", Left(eRoot.GetAttribute("PUversion"), 5))
             End If
+            If doc Is gDoc Then PUversion = XMLPUVersions.ReadPUVersion(eRoot.GetAttribute("PUversion"))
         End If
 
         ' Adds the 0 to the small numbers of liftouts and robots

@@ -29,7 +29,7 @@ Partial Public Class frmMain
         Dim xe As XmlElement = CType(n.Tag, clsNodeInfo).XMLelement
         If xe Is Nothing Then Exit Function
         If xe.Name = "I" Then
-            Dim Title As String = gTR("Comment to Line") & " " & Strings.Left(n.Text, 2) & ": " & Mid(n.Text, 4, 31).Trim
+            Dim Title As String = gTR("Comment to Line") & " " & Strings.Left(n.Text, 3).Trim & ": " & Mid(n.Text, 4, 31).Trim
             Dim Msg As String = gTR("Enter text for Comment") & Chr(13) & Chr(10) & gTR("A spacebar character erases the content") & Chr(13) & Chr(10)
             Dim default_value As String = basNodeFinder.GetDefaultCommentToInstruction(xe, Nothing, False, False)
             Dim s As String = InputBox(Msg, Title, default_value)
