@@ -378,7 +378,7 @@ Friend Module basNodeFinder
                                 End If
                             End If
                         End If
-                        Ix += a.Mask.Length
+                        Ix += a.Mask.Length - 1
                     Next
                 End If
             End If
@@ -501,8 +501,8 @@ Friend Module basNodeFinder
                         Return Outp
                     End If
 
-                    I1 += a.Mask.Length
-                    I2 += a.Mask.Length ' the same as I1 if there is no hidden code
+                    I1 += a.Mask.Length - 1
+                    I2 += a.Mask.Length - 1 ' the same as I1 if there is no hidden code
                 Next
             End If
         End If

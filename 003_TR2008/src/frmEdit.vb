@@ -55,7 +55,10 @@ Public Class frmEdit
         Dim i As Integer
         Dim j As Integer
         ' The Y offset centres one line of text vertically in Panel1.
-        Dim z As New Point(1, (Main.Panel1.Height - CInt(Main.Panel1.CreateGraphics.MeasureString("A", Main.Panel1.Font).Height)) \ 2)
+        Dim z As Point
+        Using g As Graphics = Main.Panel1.CreateGraphics
+            z = New Point(1, (Main.Panel1.Height - CInt(g.MeasureString("A", Main.Panel1.Font).Height)) \ 2)
+        End Using
         Dim Element As Control
         Dim NextBox As TextBox
 
@@ -139,7 +142,7 @@ Public Class frmEdit
             If s.Length = 0 Then s = "..."
             CommentBox = AddTextBox(s, z)
             CommentBox.BackColor = Color.White
-            CommentBox.Width = Main.Panel1.ClientRectangle.Width - Me.Location.X
+            CommentBox.Width = Main.Panel1.ClientRectangle.Width - CommentBox.Left
             c.Add(CommentBox)
             ' A fresh map each load drops boxes from the previous instruction.
             NextArgumentBox = New Dictionary(Of TextBox, TextBox)
@@ -297,7 +300,9 @@ Public Class frmEdit
                 .TextAlign = HorizontalAlignment.Center
             End If
 
-            .Width = .CreateGraphics.MeasureString(.Text, .Font).Width
+            Using g As Graphics = .CreateGraphics
+                .Width = g.MeasureString(.Text, .Font).Width
+            End Using
             Location.X += .Width
             AddHandler Tbox.TextChanged, AddressOf TextChange
             AddHandler Tbox.Enter, AddressOf EnterControl
@@ -765,7 +770,7 @@ Public Class frmEdit
                 Exit For
             End If
 
-            i += Arg.Mask.Length
+            i += Arg.Mask.Length - 1
         Next
     End Sub
 
