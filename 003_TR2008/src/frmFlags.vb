@@ -221,6 +221,9 @@ Public Class frmFlags
 
         Next
 
+		ft.Dispose()
+		g.Dispose()
+
 		lstFlags.Visible = True
 
 	End Sub
