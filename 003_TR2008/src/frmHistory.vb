@@ -252,7 +252,9 @@ Public Class frmHistory
                 LoadHistory()
             End If
         Catch ex As Exception
+            frmMain.tvwBox.Visible = True
             If Not gExec Then MsgBox(ex.Message)
+            LoadHistory()
         End Try
         cmdClear.Enabled = False
         If tvwBox.Nodes.Count > 0 Then
