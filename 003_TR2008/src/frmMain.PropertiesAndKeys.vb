@@ -95,7 +95,7 @@ Partial Public Class frmMain
             Dim question As String = NewIndex & vbCrLf & gTR("Destination number already in use.")
             question &= vbCrLf & " " & OldIndex & " <==> " & NewIndex & " " & gTR("Swap indexes?")
             ' DefaultButton2 makes No the default, so pressing Enter declines the swap.
-            If MsgBox(question, MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, Title) = MsgBoxResult.No Then
+            If MsgBox(question, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, Title) = MsgBoxResult.No Then
                 Return nSwop
             End If
             xSwop = CType(CType(nSwop.Tag, clsNodeInfo).XMLelement, XmlElement)
@@ -132,7 +132,7 @@ Partial Public Class frmMain
                     ChangeInstructions(OldIndex, NewIndex, ElementName, nSwop, xp, n.Parent)
                 Else
                     ChangeInstructions(xSwop, SwopNode, OldIndex, NewIndex, _
-                                    ElementName, nSwop, xp, cd, n.Parent)
+                                    ElementName, nSwop, xp, cd, nSwopParent)
                 End If
         End Select
         Return nSwop
@@ -264,7 +264,7 @@ Partial Public Class frmMain
             xSwop = CType(CType(n.Tag, clsNodeInfo).XMLelement, XmlElement)
             RefreshCaptions(nSwop)
             Dim NewInstructions As Dictionary(Of TreeNode, String) = basNodeFinder.GetAllInstructionsContaining(NewIndex, OldIndex, ff, nSwop)
-            If NewInstructions.Count > 0 Then
+            If OldInstructions.Count + NewInstructions.Count > 0 Then
                 ca = gTR("Indices have been swapped") & " " & OldIndex & " <==> " & NewIndex
                 ca &= vbCrLf & gTR("Modify instructions?") & vbCrLf & _
                         OldInstructions.Count + NewInstructions.Count & " " & _
@@ -388,7 +388,7 @@ Partial Public Class frmMain
                             ' child D under itself.
                             n = AdderHandler(n.Parent, cd)
                         Else
-                            If cd.Children(0).Name = "D" Then
+                            If cd.Children.Count > 0 AndAlso cd.Children(0).Name = "D" Then
                                 cd = cd.Children(0)
                                 n = AdderHandler(n, cd)
                             ElseIf a.Name = "R" Then
@@ -467,10 +467,10 @@ Partial Public Class frmMain
                 ' Shift+Down marks the current and the next instruction, and Shift+Up marks the
                 ' current and the previous. Neither ever marks the first or the last child.
                 If e.KeyCode = Keys.Down Then
-                    If Not (n Is n.Parent.FirstNode) Then Selected.Add(n)
+                    If Not (n Is n.Parent.FirstNode Or n Is n.Parent.LastNode) Then Selected.Add(n)
                     If Not (n.NextNode Is n.Parent.LastNode) Then Selected.Add(n.NextNode)
                 ElseIf e.KeyCode = Keys.Up Then
-                    If Not (n Is n.Parent.LastNode) Then Selected.Add(n)
+                    If Not (n Is n.Parent.FirstNode Or n Is n.Parent.LastNode) Then Selected.Add(n)
                     If Not (n.PrevNode Is n.Parent.FirstNode) Then Selected.Add(n.PrevNode)
                 End If
                 For Each p As TreeNode In Selected

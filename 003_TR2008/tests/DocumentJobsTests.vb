@@ -161,6 +161,12 @@ Public Class DocumentJobsTests
         Assert.Equal(10, Wash().Nodes.Count)
         Assert.Null(Xml(Wash()).SelectSingleNode("I[@A=""'30""]"))
 
+        ' 02 is in use: Yes swaps the two outputs, Yes moves the instructions of 01 to 02.
+        Answer("02", "Yes", "Yes")
+        ClickPopup(Descriptions.Nodes(1).Nodes(0), "Change Index")
+        Assert.Equal("02", Xml(Descriptions.Nodes(1)).SelectSingleNode("D[@D='Close gripper']/@X").Value)
+        Assert.Equal({"O02", "o02"}, Xml(f.tvwBox.Nodes(0).Nodes(1)).SelectNodes(".//I[@C='Close gripper']/@A").Cast(Of Xml.XmlNode).Select(Function(a) a.Value).ToArray)
+
         Answer("05")
         ClickPopup(Descriptions.Nodes(1).Nodes(1), "Change Index")
         Assert.Equal({"01", "05"}, Xml(Descriptions.Nodes(1)).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("X")).ToArray)
