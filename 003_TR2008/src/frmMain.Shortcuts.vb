@@ -317,7 +317,9 @@ Partial Public Class frmMain
         txtBox.Clear()
         ' The tab column sits 10% past the width of "Ctrl+Shift+F9" in the regular face of the
         ' box's font. For example, 80.5 px gives 88.55, stored as 89 after the Integer conversion.
-        TabPosition = 1.1 * txtBox.CreateGraphics.MeasureString("Ctrl+Shift+F9", New Font(txtBox.Font, FontStyle.Regular)).Width
+        Using g As Graphics = txtBox.CreateGraphics(), f As New Font(txtBox.Font, FontStyle.Regular)
+            TabPosition = 1.1 * g.MeasureString("Ctrl+Shift+F9", f).Width
+        End Using
 
         TabStops = New Integer() {TabPosition}
         txtBox.SelectionTabs = TabStops
