@@ -165,7 +165,9 @@ Partial Public Class frmMain
                 Else
                     ' Unrecognised data is written to BadFormat.txt in the application folder,
                     ' replacing any earlier content.
-                    fso.OpenTextFile(gAppPath & "\BadFormat.txt", IOMode.ForWriting, True).Write(ReceivedData)
+                    Dim ts As TextStream = fso.OpenTextFile(gAppPath & "\BadFormat.txt", IOMode.ForWriting, True)
+                    ts.Write(ReceivedData)
+                    ts.Close()
                     If Not gExec Then Stop
                 End If
                 '
@@ -577,12 +579,13 @@ Partial Public Class frmMain
         '
         sFile = " (with original comments)"
         ' Keeps the suffix from being added twice. When the current name already has it, the
-        ' backup is written to the current path itself.
+        ' suffix is added again only if the backup would otherwise land on the current path.
         If InStr(OldFileName, sFile) > 0 Then sFile = ""
         '
         NewFileName = fso.GetParentFolderName(OldFileName)
         If Meridian Then NewFileName = gAppPath & "\Temp Meridian\"
         NewFileName = NewFileName + "\" + fso.GetBaseName(OldFileName) & sFile & "." & fso.GetExtensionName(OldFileName)
+        If StrComp(NewFileName, OldFileName, CompareMethod.Text) = 0 Then NewFileName = fso.GetParentFolderName(OldFileName) + "\" + fso.GetBaseName(OldFileName) & " (with original comments)." & fso.GetExtensionName(OldFileName)
         '
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         'Saving current under new name
@@ -680,11 +683,15 @@ Partial Public Class frmMain
             ' Silent mode skips the reload, so the XmlElement keys saved in RoutineNames and the
             ' entries in NodePerXML still refer to the live document when comments are rebuilt
             ' below. If the save prompt is not answered Yes, nothing is cleared and Msg stays
-            ' empty, yet rebuilding and saving still run.
+            ' empty, and the update stops there.
             Msg = RemoveAllComments(True)
         Catch ex As Exception
             MsgBox(ex.Message, vbExclamation, Nothing)
         End Try
+        If Msg.Length = 0 Then
+            Cursor.Current = System.Windows.Forms.Cursors.Default
+            Exit Sub
+        End If
         '
         'Update for every ipu
         mReconstructComments(IPUs)
