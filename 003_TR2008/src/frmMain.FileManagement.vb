@@ -18,13 +18,14 @@ Partial Public Class frmMain
 
         Try
             ' The list file holds one path per line; text after the last CRLF is never read.
-            If Not fso.FileExists(Path) Then fso.OpenTextFile(Path, IOMode.ForWriting, True).Write("")
-            If fso.OpenTextFile(Path, IOMode.ForReading).AtEndOfStream Then
+            If Not fso.FileExists(Path) Then fso.OpenTextFile(Path, IOMode.ForWriting, True).Close()
+            Dim listText As String = ReadRecentFile(Path)
+            If listText.Length = 0 Then
                 ' The item just before the first recent entry is hidden when the list is empty.
                 mnuFile.DropDownItems(FirstRecentIndex - 1).Visible = False
             Else
                 mnuFile.DropDownItems(FirstRecentIndex - 1).Visible = True
-                Dim txt As String = fso.OpenTextFile(Path, IOMode.ForReading).ReadAll
+                Dim txt As String = listText
                 Dim p As Integer = 0
 
                 Do
@@ -103,11 +104,8 @@ Partial Public Class frmMain
         Dim p As Integer
         Dim item As Object, MI As ToolStripMenuItem
 
-        If Not fso.FileExists(s) Then fso.OpenTextFile(s, IOMode.ForWriting, True).Write("")
-        txt = ""
-        If Not fso.OpenTextFile(s, IOMode.ForReading).AtEndOfLine Then
-            txt = fso.OpenTextFile(s, IOMode.ForReading).ReadAll
-        End If
+        If Not fso.FileExists(s) Then fso.OpenTextFile(s, IOMode.ForWriting, True).Close()
+        txt = ReadRecentFile(s)
 
         Do
             ' Case-insensitive, and every copy is removed, so the path ends up only once, on the
@@ -150,9 +148,9 @@ Partial Public Class frmMain
         Dim txt As String = ""
         Dim p As Integer
 
-        If Not fso.FileExists(s) Then fso.OpenTextFile(s, IOMode.ForWriting, True).Write("")
-        If Not fso.OpenTextFile(s, IOMode.ForReading).AtEndOfStream Then
-            txt = fso.OpenTextFile(s, IOMode.ForReading).ReadAll
+        If Not fso.FileExists(s) Then fso.OpenTextFile(s, IOMode.ForWriting, True).Close()
+        txt = ReadRecentFile(s)
+        If txt.Length > 0 Then
             ' Unlike AddToRecent this match is case-sensitive and removes only the first copy; the
             ' file is rewritten either way.
             p = InStr(txt, Path & vbCrLf)
@@ -167,6 +165,16 @@ Partial Public Class frmMain
         End If
 
     End Sub
+
+    Private Function ReadRecentFile(ByVal p As String) As String
+        Dim ts As TextStream = CType(fso.OpenTextFile(p, IOMode.ForReading), TextStream)
+        Try
+            If ts.AtEndOfStream Then Return ""
+            Return ts.ReadAll
+        Finally
+            ts.Close()
+        End Try
+    End Function
 
     Private Sub cmdNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNew.Click
         mnuNew_Click(Me, New EventArgs)
