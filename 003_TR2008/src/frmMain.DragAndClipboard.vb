@@ -526,7 +526,7 @@ Partial Public Class frmMain
             ThisClassInstance = CType(targetNode.Tag, clsNodeInfo)
 
             ' A single cut is refused for the first or last child of its parent.
-            If targetNode.Parent.FirstNode Is targetNode Or targetNode.Parent.LastNode Is targetNode Then Exit Sub
+            If targetNode.PrevNode Is Nothing Or targetNode.NextNode Is Nothing Then Exit Sub
 
             NodeInClipBoard = targetNode
             ThisClassInstance.RemoveAtFirstPaste = True

@@ -211,6 +211,9 @@ Public Class DocumentJobsTests
         Assert.Equal({"#01", "*01", "I01", "S3", "X01", "C01", "X02", "X01", "*02", "'30", "P01", "J"},
                      Xml(Wash()).ChildNodes.Cast(Of Xml.XmlElement).Select(Function(x) x.GetAttribute("A")).ToArray)
 
+        ' The root, with no parent, is refused like a first or last child.
+        f.tvwBox.SelectedNode = f.tvwBox.Nodes(0)
+        CallPrivate(f, "CutNodeToClipBoard", f.tvwBox, EventArgs.Empty)
         f.tvwBox.SelectedNode = Wash().Nodes(2)
         CallPrivate(f, "CutNodeToClipBoard", f.tvwBox, EventArgs.Empty)
         f.tvwBox.SelectedNode = Wash().Nodes(10)
