@@ -212,7 +212,7 @@ Partial Public Class frmMain
             NodeInWorkAreaSelected.EnsureVisible()
             NodeInImportAreaSelected.EnsureVisible()
             Me.Refresh()
-            Cursor.Current = Cursors.WaitCursor
+            Cursor.Current = Cursors.Default
         End If
     End Sub
     Private Sub ClearColors(ByVal n As TreeNode, ByVal f As Drawing.Font)
