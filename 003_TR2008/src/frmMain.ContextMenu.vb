@@ -504,7 +504,7 @@ Partial Public Class frmMain
                                         EndItem = EndItem.PrevNode
                                     End If
                                     Dim n As TreeNode = StartItem
-                                    Do
+                                    Do While n.Index <= EndItem.Index
                                         n.ImageKey = "multiple"
                                         n.SelectedImageKey = n.ImageKey
                                         If n Is EndItem Then Exit Do
@@ -622,7 +622,7 @@ Partial Public Class frmMain
                                         EndItem = EndItem.PrevNode
                                     End If
                                     Dim n As TreeNode = StartItem
-                                    Do
+                                    Do While n.Index <= EndItem.Index
                                         n.ImageKey = "multiple"
                                         n.SelectedImageKey = n.ImageKey
                                         If n Is EndItem Then Exit Do
