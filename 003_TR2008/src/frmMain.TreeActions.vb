@@ -143,7 +143,7 @@ NodeFound:
         Else                                                    'Normal tags
             xel = CreateAndAddNode(dn, xe, n, "")
         End If
-        If xel Is Nothing Then Return Nothing
+        If xel Is Nothing Then LoadingDocument = False : Return Nothing
         Dim nr As TreeNode = NodePerXML(xel)
         tvwBox.SelectedNode = nr
         ' Elements with a D attribute need a description. An empty answer, including a cancelled
@@ -394,7 +394,7 @@ NodeFound:
                         'Only JUMP and CALL have subroutines
                         If InStr("HK", r) > 0 Then
                             'HOME and GO have hardcoded subroutines
-                            If Strings.Right(a, 3) = "c00" Then Exit Sub
+                            If Strings.Right(a, 3) = "c00" Then GoTo HardcodedSub
                             ' For H and K the fourth character picks the block kind, with c, P and
                             ' S mapping to <, = and ?. For the other codes the first character
                             ' does, with C, P and s mapping the same way. InStr compares
@@ -477,6 +477,7 @@ NodeFound:
                             End If
                         End If
                     End If
+HardcodedSub:
             End Select
             LoadingDocument = False
             ' A new instruction removed on cancel has no TreeView any more, so no transaction is
