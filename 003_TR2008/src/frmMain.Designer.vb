@@ -914,7 +914,7 @@ Partial Class frmMain
         Me.mnuTools.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
         Me.mnuTools.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuCheckProgram, Me.mnuListPrg66, Me.mnuConfigurationOfFlags, Me.mnuListIOs, Me.ToolStripMenuItem19, Me.mnuFlagsSummary, Me.mnuGeneralInfo, Me.ToolStripMenuItem9, Me.mnuSummaryOfDescriptions, Me.ToolStripMenuItem8, Me.mnuFindReplace, Me.mnuModifiedNodes, Me.ToolStripMenuItem4, Me.mnuNotes, Me.mnuReminders, Me.ToolStripMenuItem7, Me.mnuCollapseTree, Me.ToolStripMenuItem6, Me.mnuListLiftOutSpeeds, Me.mnuNotesAndReminders, Me.ToolStripMenuItem16, Me.mnuShowCommented})
         Me.mnuTools.Name = "mnuTools"
-        Me.mnuTools.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Q), System.Windows.Forms.Keys)
+        Me.mnuTools.ShortcutKeys = System.Windows.Forms.Keys.None
         Me.mnuTools.Size = New System.Drawing.Size(55, 20)
         Me.mnuTools.Text = "Tools"
         '
