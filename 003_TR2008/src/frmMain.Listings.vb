@@ -84,7 +84,8 @@ Partial Public Class frmMain
       For Each TextPart In DescDict.Keys
          ' one part : 
          Situ = TextPart.Substring(0, 1)
-         ' Coordinates use X or Y, matching the keys stored while collecting.
+         ' Cases use S and coordinates use X or Y, matching the keys stored while collecting.
+         If TextPart = "Cases" Then Situ = "S"
          If Strings.Left(TextPart, "Coordinates".Length) = "Coordinates" Then Situ = Strings.Right(TextPart, 1)
          sb.AppendLine("<h2>" & gTR(TextPart) & "</h2>")
          sb.AppendLine("<table cellpadding=5px cellspacing=0 border=1>")

@@ -53,7 +53,8 @@ Public Class ToolJobsTests
     Public Sub ToolsListingsAndReports()
         Dim Main As String = OpenLine("<I A=""I01"" C=""Basket present"" />", "<I A=""I01"" C=""Basket present"" Note=""Check sensor"" />",
                                       "<I A=""Y02"" C=""Down"" />", "<I A=""Y02"" C=""Down"" Reminder=""1"" />",
-                                      "<I A=""'30"" C=""..."" />", "<I A=""'30"" C=""..."" Commented=""1"" />")
+                                      "<I A=""'30"" C=""..."" />", "<I A=""'30"" C=""..."" Commented=""1"" />",
+                                      "<Cases />", "<Cases><D X=""01"" D=""Full load"" /></Cases>")
 
         f.mnuProgramListing.PerformClick()
         Dim s As String = File.ReadAllText(Main & ".html")
@@ -87,6 +88,7 @@ Public Class ToolJobsTests
         f.mnuSummaryOfDescriptions.PerformClick()
         s = File.ReadAllText(Main & " Summary.html")
         Assert.Contains("<tr><td>F 05</td><td>Tank 3 free<br />R01, R02</td></tr>", s)
+        Assert.Contains("<tr><td>S 01</td><td>Full load<br />R01, R02</td></tr>", s)
         Assert.Contains("<tr><td>M 01</td><td>Waiting for basket<br />R01<br />Waiting for tank 3<br />R02<br />Lifting<br />L01</td></tr>", s)
 
         f.mnuListLiftOutSpeeds.PerformClick()
