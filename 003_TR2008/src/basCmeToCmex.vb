@@ -474,9 +474,10 @@ Module basCmeToCmex
     End Sub
 
     ''' <summary>
-    ''' Writes "{", then each instruction prefixed with Chr(2), then "\", then procedure names and
-    ''' messages, then "}". Comments (C) are not written. GetElementsByTagName returns all
-    ''' descendants in document order.
+    ''' Writes "{", then each instruction prefixed with Chr(2), then "\", then each message ("*")
+    ''' and procedure-name ("P") row with its X after a vbCr, then vbCr and "}", as received.
+    ''' Comments (C) are not written. GetElementsByTagName returns all descendants in document
+    ''' order.
     ''' </summary>
     Public Function ToCme(ByVal xRobot As XmlElement) As String
 
@@ -495,19 +496,19 @@ Module basCmeToCmex
         Next
 
         sb.Append("\")
-        For Each xre In xRobot.GetElementsByTagName("PrcNames")
-            For Each xie In xre.GetElementsByTagName("D")
-                sb.Append(Bksl + xie.GetAttribute("D"))
-            Next
-        Next
-
         For Each xre In xRobot.GetElementsByTagName("Messages")
             For Each xie In xre.GetElementsByTagName("D")
-                sb.Append(Bksl + xie.GetAttribute("D"))
+                sb.Append(vbCr + "*" + xie.GetAttribute("X") + xie.GetAttribute("D"))
             Next
         Next
 
-        sb.Append("}")
+        For Each xre In xRobot.GetElementsByTagName("PrcNames")
+            For Each xie In xre.GetElementsByTagName("D")
+                sb.Append(vbCr + "P" + xie.GetAttribute("X") + xie.GetAttribute("D"))
+            Next
+        Next
+
+        sb.Append(vbCr + "}")
 
         Return sb.ToString
     End Function

@@ -94,6 +94,8 @@ Public Class TransferTests
         Assert.Equal({"<01", "Y02", "O01", "R"}, r.SelectNodes("Subroutines/R/I/@A").Cast(Of XmlNode).Select(Function(a) a.Value).ToArray)
         Assert.Equal({"Waiting", "Basket in tank 3"}, r.SelectNodes("Messages/D/@D").Cast(Of XmlNode).Select(Function(a) a.Value).ToArray)
         Assert.Equal("Unload", r.SelectSingleNode("PrcNames/D[@X='01']/@D").Value)
+        ' The rebuilt robot is what was received.
+        Assert.False(TR2008.basCmeToCmex.AreContentsDifferent(r))
         Assert.Contains("End of Transfer", f.txtBox.Text)
     End Sub
 
