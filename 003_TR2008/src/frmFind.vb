@@ -533,7 +533,7 @@ Public Class frmFind
         If MsgBox(Msg, mess, gTR("Replace")) = MsgBoxResult.Cancel Then Exit Sub
         Dim I As ListViewItem
         Dim Node As TreeNode
-        For Each I In Me.lstResult.Items
+        For Each I In New ArrayList(Me.lstResult.Items)
             If I.Checked Then
                 Node = CType(I.Tag, TreeNode)
                 RemoveNodeAndChildren(Node)

@@ -113,7 +113,7 @@ Public Class ToolJobsTests
 
     ''' <summary>
     ''' Job 8: frmFind finds the Move X instructions by mask, replaces one with a new comment,
-    ''' deletes another, goes to a third; then Collapse Tree.
+    ''' deletes two others, goes to a fourth; then Collapse Tree.
     ''' </summary>
     <Fact>
     Public Sub FindReplaceDeleteGoToAndCollapse()
@@ -133,10 +133,13 @@ Public Class ToolJobsTests
         Assert.Equal("Over tank 5", Wash.ChildNodes(4).Attributes("C").Value)
 
         Find.lstResult.Items(1).Checked = True
+        Find.lstResult.Items(2).Checked = True
+        Dim Positions As Xml.XmlElement = CType(CType(Find.lstResult.Items(2).Tag, TreeNode).Tag, TR2008.clsNodeInfo).XMLelement
         CallPrivate(Find, "EnableControls")
         Find.cmdDelete.PerformClick()
         Assert.Equal(10, Wash.SelectNodes("I").Count)
         Assert.False(Wash.OuterXml.Contains("A=""X02"""))
+        Assert.Null(Positions.ParentNode)
 
         Dim Rinse As ListViewItem = Find.lstResult.Items.Cast(Of ListViewItem).Single(Function(i) i.SubItems(1).Text = "Prg N°01 Rinse")
         Rinse.Selected = True
