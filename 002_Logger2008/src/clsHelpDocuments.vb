@@ -820,7 +820,7 @@ Public Class clsHelpDocuments
 
     Sub Settings()
         AddHeader("Settings", "Settings")
-        doc.AppendLine(gTR("Shortcut") & " = Ctrl+T")
+        doc.AppendLine(gTR("Shortcut") & " = Ctrl+S")
 
         Dim groups As List(Of String) = basSettings.GetGroups
         ' This local t shadows the class tab field for the rest of the method. With no groups the

@@ -465,7 +465,7 @@ Partial Class frmLogger
         Me.cmdSettings.Name = "cmdSettings"
         Me.cmdSettings.Size = New System.Drawing.Size(36, 67)
         Me.cmdSettings.Text = "Settings"
-        Me.cmdSettings.ToolTipText = "Ctrl+T"
+        Me.cmdSettings.ToolTipText = "Ctrl+S"
         '
         'cmdLogSettings
         '
@@ -924,8 +924,8 @@ Partial Class frmLogger
         '
         Me.mnuSettings.Image = CType(resources.GetObject("mnuSettings.Image"), System.Drawing.Image)
         Me.mnuSettings.Name = "mnuSettings"
-        Me.mnuSettings.ShortcutKeyDisplayString = "Ctrl+T"
-        Me.mnuSettings.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.T), System.Windows.Forms.Keys)
+        Me.mnuSettings.ShortcutKeyDisplayString = "Ctrl+S"
+        Me.mnuSettings.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
         Me.mnuSettings.Size = New System.Drawing.Size(375, 22)
         Me.mnuSettings.Text = "Settings"
         '

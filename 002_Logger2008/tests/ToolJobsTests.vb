@@ -61,6 +61,10 @@ Public Class ToolJobsTests
                                                s.Close()
                                            End Sub))
             frm.mnuSettings.PerformClick()
+            ' The keys open Settings: no other menu item takes them.
+            Dim Items As Func(Of ToolStripItemCollection, IEnumerable(Of ToolStripMenuItem)) = Nothing
+            Items = Function(c) c.OfType(Of ToolStripMenuItem).SelectMany(Function(i) {i}.Concat(Items(i.DropDownItems)))
+            Assert.Single(Items(frm.mnuStrip.Items), Function(i) i.ShortcutKeys = frm.mnuSettings.ShortcutKeys)
             Assert.Equal("1", TempAppPath.Query("SELECT Value FROM Settings WHERE Setting = 'Require Operator Login for Logger'"))
         End Using
     End Sub
