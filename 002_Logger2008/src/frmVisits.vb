@@ -188,7 +188,7 @@ Public Class frmVisits
                                     Next
                                 End With
                                 rs.MoveNext()
-                                If Not rs.EOF Then item = .Add("")
+                                If Not rs.EOF Then item = .Add(New ListViewItem({"", "", ""}))
 
 
                             Loop

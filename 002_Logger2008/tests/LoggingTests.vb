@@ -150,6 +150,9 @@ Public Class LoggingTests
             ' The first visit's instrument, with a Min and a Max that differ.
             rs = gDB.OpenRecordset("Visit Values", DAO.RecordsetTypeEnum.dbOpenDynaset)
             rs.Edit() : rs.Fields("Average").Value = 50 : rs.Fields("Min").Value = 40 : rs.Fields("Max").Value = 60 : rs.Update()
+            ' A second instrument in that visit.
+            Dim Ids As Object() = {rs.Fields("BasketID").Value, rs.Fields("VisitID").Value}
+            rs.AddNew() : rs.Fields("BasketID").Value = Ids(0) : rs.Fields("VisitID").Value = Ids(1) : rs.Fields("InstrumentID").Value = 14 : rs.Update()
             Dim Analyzer As frmBaskets = Logger2008.My.MyProject.Forms.frmBaskets
             Try
                 Analyzer.Show()
@@ -160,9 +163,10 @@ Public Class LoggingTests
                 Assert.Contains("Tank 2", IO.File.ReadAllText(Printout))
                 Analyzer.mnuVisits.PerformClick()
                 Dim Visits As ListView.ListViewItemCollection = Logger2008.My.MyProject.Forms.frmVisits.lstBox.Items
-                Assert.Equal({"Tank 1", "Tank 2"}, Visits.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                Assert.Equal({"Tank 1", "", "Tank 2"}, Visits.Cast(Of ListViewItem).Select(Function(i) i.Text))
                 Assert.Equal(#12:20:00 AM#.ToShortTimeString, Visits(0).SubItems(1).Text)
                 Assert.Equal({"Temperature tank 1", "50", "40", "60"}, {3, 5, 6, 7}.Select(Function(i) Visits(0).SubItems(i).Text))
+                Assert.Equal({"Conductivity tank 2", "µS/cm"}, {3, 4}.Select(Function(i) Visits(1).SubItems(i).Text))
             Finally
                 Logger2008.My.MyProject.Forms.frmVisits.Close()
                 Logger2008.My.MyProject.Forms.frmBrowser.Close()
