@@ -191,8 +191,8 @@ Module FSA
                         ElseIf vn = "format" Then  'v= ##0.0
                             ni.Format = v
                             ' Decimals counts the characters after the first dot, so "##0.00" gives
-                            ' 2. A format without a dot makes s(1) out of range and stops the parse.
-                            Dim s As String() = Split(v, ".")
+                            ' 2 and a format without a dot, such as "##0", gives 0.
+                            Dim s As String() = Split(v & ".", ".")
                             ni.Decimals = Len(s(1))
                         ElseIf vn = "UM" Then
                             ni.Unit = v
@@ -593,6 +593,7 @@ Module FSA
             For Each k As UInt16 In d.Keys
                 Dim ni As clsNodeInfo = d(k)
                 Dim x As Xml.XmlElement = ni.XmlElement
+                If x Is Nothing Then Continue For
                 s.Append(t2)
                 For Each v As String In Split("DralaliaBusLabel DralaliaBusAddress DralaliaBusId", " ")
                     For Each a As Xml.XmlAttribute In x.Attributes
@@ -617,6 +618,7 @@ Module FSA
             For Each k As UInt16 In d.Keys
                 Dim ni As clsNodeInfo = d(k)
                 Dim x As Xml.XmlElement = ni.XmlElement
+                If x Is Nothing Then Continue For
                 s.Append(t2)
                 For Each v As String In Split("DralaliaBusLabel DralaliaBusAddress DralaliaBusId Unit Decimals", " ")
                     For Each a As Xml.XmlAttribute In x.Attributes

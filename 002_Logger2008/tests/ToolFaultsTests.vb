@@ -1,5 +1,5 @@
 ''' <summary>
-''' The five faults of the tools, operators and settings, each run on the example installation
+''' The six faults of the tools, operators and settings, each run on the example installation
 ''' through frmLogger's own menu handlers, with the dialogs answered as a person would.
 ''' </summary>
 <Collection("gAppPath")>
@@ -126,9 +126,9 @@ Public Class ToolFaultsTests
     End Function
 
     ''' <summary>
-    ''' Synchronize with FSA file on an export that changes instrument 1, drops instrument 2 and
-    ''' alarm 3 and brings instrument 5 (two decimals) and alarm 6: the tree and the .cmgx follow, and
-    ''' the graphics draw the tree's instruments.
+    ''' Synchronize with FSA file on an export that changes instrument 1 (to no decimals), drops
+    ''' instrument 2 and alarm 3 and brings instrument 5 (two decimals) and alarm 6: the tree and the
+    ''' .cmgx follow, and the graphics draw the tree's instruments.
     ''' </summary>
     <Fact>
     Public Sub SynchronizeWithFsaFileAndTheGraphicsDrawTheTree()
@@ -136,7 +136,7 @@ Public Class ToolFaultsTests
             Dim frm As frmLogger = app.OpenExample()
             Dim Fsa As String = IO.Path.Combine(app.Folder, "Example.fsa")
             IO.File.WriteAllText(Fsa, "<Root>" &
-                "<AlarmsQuery><lb>1</lb><description_a>Temperature tank 1</description_a><_cod>1</_cod><POSITION>1</POSITION><format>##0.0</format><UM>°F</UM><target>1</target></AlarmsQuery>" &
+                "<AlarmsQuery><lb>1</lb><description_a>Temperature tank 1</description_a><_cod>1</_cod><POSITION>1</POSITION><format>##0</format><UM>°F</UM><target>1</target></AlarmsQuery>" &
                 "<AlarmsQuery><lb>5</lb><description_a>pH tank 1</description_a><_cod>1</_cod><POSITION>1</POSITION><format>#0.00</format><UM>pH</UM><target>1</target></AlarmsQuery>" &
                 "<AlarmsQuery><lb>6</lb><description_a>Level high tank 1</description_a><_cod>15</_cod><POSITION>1</POSITION><target>1</target></AlarmsQuery>" &
                 "</Root>")
@@ -146,12 +146,34 @@ Public Class ToolFaultsTests
             Assert.Equal({1US, 5US}, GetNodeInfosOfXmlName("Instrument").Select(Function(ni) ni.DralaliaBusId).OrderBy(Function(u) u).ToArray)
             Assert.Equal({6US}, GetNodeInfosOfXmlName("Digital_Alarm").Select(Function(ni) ni.DralaliaBusId).ToArray)
             Assert.Equal("°F", GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 1).Unit)
+            Assert.Equal(0, GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 1).Decimals)
             Assert.Equal(2, GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 5).Decimals)
             Assert.Equal({"Tank 1"}, GetNodeInfosOfXmlName("Instrument").First(Function(ni) ni.DralaliaBusId = 1).AffectedPositions.Select(Function(n) n.Text))
             Assert.Contains("DralaliaBusId=""5""", IO.File.ReadAllText(IO.Path.Combine(app.Folder, "Example.cmgx")))
             Using b As New System.Drawing.Bitmap(400, 400)
                 gGraphics.pnlLine.DrawToBitmap(b, New System.Drawing.Rectangle(0, 0, 400, 400))
             End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Synchronize with FSA file on an installation whose first working position is C, where an
+    ''' export's instrument on positions 2 and 3 can't be placed: the save goes on without it, and
+    ''' the report leaves it out.
+    ''' </summary>
+    <Fact>
+    Public Sub SynchronizeWithFsaFileListsAnEntryItCouldNotAdd()
+        Using app As New TempAppPath
+            Dim frm As frmLogger = app.OpenExample()
+            CType(gDoc.DocumentElement.SelectSingleNode("descendant::AutomaticProgram"), System.Xml.XmlElement).SetAttribute("FirstWorkingPosition", "C")
+            Dim Fsa As String = IO.Path.Combine(app.Folder, "Example.fsa")
+            IO.File.WriteAllText(Fsa, IO.File.ReadAllText(Fsa).Replace("</FSdbDataSet>",
+                "<AlarmsQuery><lb>5</lb><description_a>pH tanks</description_a><POSITION>2,3</POSITION><format>#0.00</format><UM>pH</UM><target>1</target></AlarmsQuery></FSdbDataSet>"))
+            app.Answer(Fsa, "Yes")
+            frm.mnuSynchronizeWithFSAFile.PerformClick()
+            Assert.Equal(0, app.Unanswered)
+            Assert.DoesNotContain("pH tanks", IO.File.ReadAllText(IO.Path.Combine(app.Folder, "Detailed FSA Synch Report.txt")))
+            Assert.DoesNotContain(5US, GetNodeInfosOfXmlName("Instrument").Select(Function(ni) ni.DralaliaBusId))
         End Using
     End Sub
 End Class
