@@ -836,7 +836,7 @@ Friend Module basSimulator
             Dim s As String = GetAttribute(x, "A")
             Dim ds As String = ""
             ' Only "I" elements with an A attribute are mapped. An unknown key halts in the
-            ' debugger, and in every other case the raw A text is returned.
+            ' debugger outside gExec, and in every other case the raw A text is returned.
             If x.Name = "I" Then
                 If s.Length > 0 Then
                     Dim mu As String = MakeKeyFromASCII(s)
@@ -844,7 +844,7 @@ Friend Module basSimulator
                         Dim dx As XElement = Instructions(mu)
                         s = MapArguemnts(s, dx)
                     Else
-                        Stop
+                        If Not gExec Then Stop
                     End If
                 End If
             End If
