@@ -74,6 +74,7 @@ Partial Class IPU
             Exit Sub
         End If
         x = GetFirstExecutableInstruction(x)
+        xCurrentInstruction = x
 
         Dim A As String, ins As String
         Dim MoveToNext As Boolean = True
@@ -90,7 +91,8 @@ Partial Class IPU
             If MessageInstruction(x, A, ins) Then Exit Do
             MakeTimeCorrection()
             ' Branching, movement and waiting handlers set xCurrentInstruction themselves, so the
-            ' automatic advance is turned off for them.
+            ' automatic advance is turned off for them, as for a timer or aux start that begins a
+            ' wait: the wait check steps on when it ends.
             If BranchingInstruction(x, A, ins) Then MoveToNext = False : Exit Do
             MakeTimeCorrection()
             If CellsInstruction(x, A, ins) Then Exit Do
@@ -105,9 +107,9 @@ Partial Class IPU
             MakeTimeCorrection()
             If WaitingInstruction(x, A, ins) Then MoveToNext = False : Exit Do
             MakeTimeCorrection()
-            If TimersSettingAndReadingInstruction(x, A, ins) Then Exit Do
+            If TimersSettingAndReadingInstruction(x, A, ins) Then MoveToNext = WaitTimer Is Nothing : Exit Do
             MakeTimeCorrection()
-            If ActivationInstruction(x, A, ins) Then Exit Do
+            If ActivationInstruction(x, A, ins) Then MoveToNext = WaitingAux = 0 : Exit Do
             MakeTimeCorrection()
             If OtherInstruction(x, A, ins) Then Exit Do
             MakeTimeCorrection()
@@ -380,10 +382,10 @@ Partial Class IPU
                 If v2 > 0 And v1 > 0 Then
                     i = 0
                     For Each ukv In IPUs
-                        If Not Robot Then
+                        If Not ukv.Value.Robot Then
                             i += 1
                             If i = v2 Then
-                                NextProgram = v1
+                                ukv.Value.NextProgram = v1
                                 Exit For
                             End If
                         End If
@@ -444,7 +446,6 @@ Partial Class IPU
             Case "]"
                 ' The pause scales with the speed factor: 5 at factor 4, 1 at factor 1.
                 WaitTimer = New SimTimer(CInt(5 * SpeedFactor / 4))
-                WaitExit = True
             Case "X", "Y"
                 If Coordinates.ContainsKey(ni) Then
                     ' The coordinate is looked up by the whole instruction text.
@@ -478,12 +479,11 @@ Partial Class IPU
                     v2 = Val(Right(A, 3))
                     WaitTimer = New SimTimer(5)
                 End If
-                WaitExit = True
+                WaitExit = Robot
             Case "v"
                 v1 = Val(Mid(A, 2, 3))
                 v2 = Val(Right(A, 2))
                 WaitTimer = New SimTimer(60)
-                WaitExit = True
         End Select
         If WaitExit Then xCurrentInstruction = xCurrentInstruction.ElementsAfterSelf.First
         Return True
@@ -523,6 +523,7 @@ Partial Class IPU
             Case "W", "w"
                 ' The wait shares the SimTimer object of timer v1.
                 WaitTimer = Timers(v1)
+                WaitExit = WaitTimer Is Nothing
             Case "A"
                 ' Steps on only when no auxiliary wait is pending.
                 WaitExit = Not CheckWaitingAux()
@@ -861,8 +862,8 @@ Partial Class IPU
         Next
         For Each t As SimTimer In Timers.Values
             ' Timers with interval 0 are the unset ones created in the constructor, and they are
-            ' left alone.
-            If t.Interval > 0 Then t.Reinitialize()
+            ' left alone, as are the ones a threshold dropped.
+            If t IsNot Nothing AndAlso t.Interval > 0 Then t.Reinitialize()
         Next
         If WaitTimer IsNot Nothing Then WaitTimer.Reinitialize()
     End Sub

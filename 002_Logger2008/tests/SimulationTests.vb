@@ -7,11 +7,16 @@
 <Collection("gAppPath")>
 Public Class SimulationTests
 
-    ''' <summary>Opens the example, starts the simulation from its menu, runs Test and stops it.</summary>
-    Private Shared Sub Simulate(Test As Action(Of TempAppPath))
+    ''' <summary>
+    ''' Opens the example, lets Edit rewrite its .cmex, starts the simulation from its menu, runs Test
+    ''' and stops it.
+    ''' </summary>
+    Private Shared Sub Simulate(Test As Action(Of TempAppPath), Optional Edit As Func(Of String, String) = Nothing)
         Using app As New TempAppPath
             app.CopyFromBin("PUversions2008.cmsx", "Robot Data.xml")
             Dim frm As frmLogger = app.OpenExample()
+            Dim Cmex As String = IO.Path.Combine(app.Folder, "Example.cmex")
+            If Edit IsNot Nothing Then IO.File.WriteAllText(Cmex, Edit(IO.File.ReadAllText(Cmex)))
             frm.StartSimulationMenu_Click()
             Try
                 Assert.True(SimulationOnGoing)
@@ -54,6 +59,52 @@ Public Class SimulationTests
                      TempAppPath.PumpUntil(Function() False, 0.2)
                      Assert.Same(Held, Robot.xCurrentInstruction)
                  End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A wait runs its line once: the robot's pause after a commented line, and the lift-out's speed
+    ''' line, after which its pause still runs.
+    ''' </summary>
+    <Fact>
+    Public Sub EachWaitingLineRunsOnceAndThenTheNextLine()
+        Simulate(Sub(app)
+                     Dim Robot As IPU = IPUs.Values.First(Function(u) u.Robot)
+                     Dim Liftout As IPU = IPUs.Values.First(Function(u) Not u.Robot)
+                     SimForm.StartAllButton.PerformClick()
+                     Assert.True(TempAppPath.PumpUntil(Function() Robot.xCurrentInstruction.ElementsBeforeSelf.LastOrDefault?.Attribute("A").Value = "*06"))
+                     SimForm.StopSimButton.PerformClick()
+                     Dim Names As Func(Of ExecutedInstruction, String()) = Function(e) e.Children.Select(Function(c) c.element.Attribute("A").Value).ToArray
+                     Dim First As Func(Of IPU, ExecutedInstruction) = Function(u) u.History().First(Function(e) e.element.Attribute("A").Value = "#01")
+                     Assert.Equal({"*03", "X01", "Y02", "*04", "Y01", "X02", "Y02", "'01", "*06"}, Names(First(Robot)).Take(9))
+                     Assert.Equal({"v050", "'01", "J"}, Names(First(Liftout)))
+                 End Sub, Function(s) s.Replace("<I A=""*05"" C=""Put in tank 1"" Commented=""0""", "<I A=""*05"" C=""Put in tank 1"" Commented=""1"""))
+    End Sub
+
+    ''' <summary>
+    ''' Robot start program lines after #65: an aux start and its wait, a lift-out's next program,
+    ''' a timer threshold that waits and one that drops its timer, a wait on the dropped timer, and
+    ''' a change of the time factor; each flag shows that the line after a wait ran.
+    ''' </summary>
+    <Fact>
+    Public Sub AuxTimerAndProgramSelectLinesRunInTurn()
+        Dim Start As String = "<I A=""#65"" C=""Start"" Commented=""0"" Note="""" Reminder=""0"" />"
+        Dim Lines As String = String.Concat("F01 B03 A01 Z65-01 c01-00-30 ,01-00-10 B04 c02-00-05 ,02-00-10 W02 B05".Split(" "c).Select(Function(a) "<I A=""" & a & """ C="""" Commented=""0"" />"))
+        Simulate(Sub(app)
+                     Dim Robot As IPU = IPUs.Values.First(Function(u) u.Robot)
+                     Dim Liftout As IPU = IPUs.Values.First(Function(u) Not u.Robot)
+                     SimForm.StartAllButton.PerformClick()
+                     Assert.True(TempAppPath.PumpUntil(Function() Robot.Flags(3)))
+                     Assert.True(TempAppPath.PumpUntil(Function() Liftout.NextProgram = 65))
+                     Assert.True(TempAppPath.PumpUntil(Function() Robot.Flags(4)))
+                     Assert.True(TempAppPath.PumpUntil(Function() Robot.Flags(5)))
+                     Assert.Null(Robot.Timers(2))
+                     Dim Factor As Integer = SimForm.DropListFactor.SelectedIndex
+                     SimForm.DropListFactor.SelectedIndex = 1
+                     SimForm.DropListFactor.SelectedIndex = Factor
+                 End Sub, Function(s)
+                              Dim i As Integer = s.IndexOf(Start) + Start.Length
+                              Return s.Substring(0, i) & Lines & s.Substring(i)
+                          End Function)
     End Sub
 
     <Fact>
