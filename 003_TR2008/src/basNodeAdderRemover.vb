@@ -653,11 +653,13 @@ Module basNodeAdderRemover
                     xRoutine.SetAttribute("T", Type)
                     xi.SetAttribute("A", RoutinesCodeFromThreeLetterName.Item(Type) & CurrentRoutine)
                     If LastCode = "Prg" Then
-                        xe2 = CType(xRoutine.SelectSingleNode("I[@A='J']"), XmlElement)
-                        xe2.SetAttribute("A", "R")
+                        For Each xe2 In xRoutine.SelectNodes("I[@A='J']")
+                            xe2.SetAttribute("A", "R")
+                        Next
                     ElseIf Type = "Prg" Then
-                        xe2 = CType(xRoutine.SelectSingleNode("I[@A='R']"), XmlElement)
-                        xe2.SetAttribute("A", "J")
+                        For Each xe2 In xRoutine.SelectNodes("I[@A='R']")
+                            xe2.SetAttribute("A", "J")
+                        Next
                     End If
                 End If
 

@@ -234,6 +234,28 @@ Public Class DocumentJobsTests
     End Sub
 
     ''' <summary>
+    ''' A routine inserted into Programs becomes a Prg, and every one of its return lines turns from R
+    ''' into J; a routine with no return line is inserted as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub InsertingARoutineAsAProgramTurnsEachReturnIntoJ()
+        OpenLine("<I A=""Y01"" C=""Up"" />", "<I A=""R"" C=""Up"" />",
+                 "<I A=""B05"" C=""Tank 3 free"" />" & vbLf & "        <I A=""R"" C="""" />", "<I A=""B05"" C=""Tank 3 free"" />")
+        Dim Robot As TreeNode = f.tvwBox.Nodes(0).Nodes(1)
+        Dim Container = Function(Name As String) Robot.Nodes.Cast(Of TreeNode).Single(Function(x) x.Text.StartsWith(Name))
+        Dim Program = Function(X As String) Xml(Container("Programs")).SelectSingleNode("R[@X='" & X & "']")
+        ClickPopup(Container("Subroutines").Nodes(0), "Copy")
+        Answer("2")
+        ClickPopup(Container("Programs"), "Insert")
+        Assert.Equal({"Prg", "#02 Y02 O01 I02 J J"}, {Program("02").Attributes("T").Value, String.Join(" ", Program("02").SelectNodes("I/@A").Cast(Of Xml.XmlNode).Select(Function(a) a.Value))})
+
+        ClickPopup(Container("Procedures").Nodes(0), "Copy")
+        Answer("3")
+        ClickPopup(Container("Programs"), "Insert")
+        Assert.Equal("#03 o01 B05", String.Join(" ", Program("03").SelectNodes("I/@A").Cast(Of Xml.XmlNode).Select(Function(a) a.Value)))
+    End Sub
+
+    ''' <summary>
     ''' Ctrl and Shift held, a left click marks each of two instructions; Ctrl+C copies both and Ctrl+V
     ''' pastes both before the selected one. Ctrl+Shift+M jumps to the robot's Messages.
     ''' </summary>
