@@ -719,13 +719,13 @@ Partial Class IPU
             ' A unit is linked at most once per flag.
             If Not FlagsConfig(v1).Contains(IPUU) Then
                 FlagsConfig(v1).Add(IPUU)
-                IPUU.UpdateFlagValueAtNewConfig(v1)
+                IPUU.UpdateFlagValueAtNewConfig(v1, Flags(v1))
             End If
         End If
     End Sub
 
-    Public Sub UpdateFlagValueAtNewConfig(ByVal flagIndex As Integer)
-        Flags(flagIndex) = Flags(flagIndex)
+    Public Sub UpdateFlagValueAtNewConfig(ByVal flagIndex As Integer, ByVal value As Boolean)
+        Flags(flagIndex) = value
     End Sub
 
     Public Sub UpdateConfigFlag(ByVal flagIndex As Integer)

@@ -88,12 +88,13 @@ Public Class SimulationTests
     <Fact>
     Public Sub AuxTimerAndProgramSelectLinesRunInTurn()
         Dim Start As String = "<I A=""#65"" C=""Start"" Commented=""0"" Note="""" Reminder=""0"" />"
-        Dim Lines As String = String.Concat("F01 B03 A01 Z65-01 c01-00-30 ,01-00-10 B04 c02-00-05 ,02-00-10 W02 B05".Split(" "c).Select(Function(a) "<I A=""" & a & """ C="""" Commented=""0"" />"))
+        Dim Lines As String = String.Concat("B06 G06-02 F01 B03 A01 Z65-01 c01-00-30 ,01-00-10 B04 c02-00-05 ,02-00-10 W02 B05".Split(" "c).Select(Function(a) "<I A=""" & a & """ C="""" Commented=""0"" />"))
         Simulate(Sub(app)
                      Dim Robot As IPU = IPUs.Values.First(Function(u) u.Robot)
                      Dim Liftout As IPU = IPUs.Values.First(Function(u) Not u.Robot)
                      SimForm.StartAllButton.PerformClick()
                      Assert.True(TempAppPath.PumpUntil(Function() Robot.Flags(3)))
+                     Assert.True(Liftout.Flags(6))
                      Assert.True(TempAppPath.PumpUntil(Function() Liftout.NextProgram = 65))
                      Assert.True(TempAppPath.PumpUntil(Function() Robot.Flags(4)))
                      Assert.True(TempAppPath.PumpUntil(Function() Robot.Flags(5)))
